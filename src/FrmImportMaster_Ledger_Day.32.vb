@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class FrmImportMaster_Ledger_Day
     Inherits System.Windows.Forms.Form
 
-    Dim TAccPos() As String : Dim TAcc() As String
-
     Public Function ProcessMaster_TXT(ByVal rpath As String, PBMx As Double) As Double
 
         Dim myCount As Integer = 0

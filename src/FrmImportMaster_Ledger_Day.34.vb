@@ -157,10 +157,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
     End Sub
 
-    Private Function SqlText(value As Object) As String
-        Return Convert.ToString(value).Replace("'", "''")
-    End Function
-
     Sub SetAcSettings()
         'SET LOAN A/C
         Dim RSt1 As New VallavexTable
@@ -303,6 +299,14 @@ Partial Public Class FrmImportMaster_Ledger_Day
         DGV1.Columns(0).Width = 100
         DGV1.Columns(1).Width = 100
         DGV1.Columns(2).Width = 100
+    End Sub
+
+    Sub SetDGV2()
+        DGV2.Rows.Clear()
+        DGV2.Columns.Clear()
+        DGV2.Columns.Add("Blk1", "Name")
+        DGV2.Columns.Add("Blk2", "Type")
+        DGV2.Columns.Add("Blk3", "POS")
     End Sub
 
     Sub SetSettingWithSubGrps(Ty As String, Grp As String)

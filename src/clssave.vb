@@ -21,17 +21,19 @@ Public Class clsSave
         Fcount = 0
         dbState = 2
     End Sub
-    Public Sub Fields(ByVal Fields As String, ByVal Vnewvalue As String)
+    Public WriteOnly Property Fields(ByVal FieldName As String) As String
+        Set(ByVal Vnewvalue As String)
         If dbState = 1 Then
             Fcount = Fcount + 1
-            strFields = strFields & IIf(Fcount = 1, "", ",") & Fields
+            strFields = strFields & IIf(Fcount = 1, "", ",") & FieldName
             strValues = strValues & IIf(Fcount = 1, "", ",") & Vnewvalue
         End If
         If dbState = 2 Then
             Fcount = Fcount + 1
-            strFields = strFields & IIf(Fcount = 1, "", ",") & Fields & "=" & Vnewvalue
+            strFields = strFields & IIf(Fcount = 1, "", ",") & FieldName & "=" & Vnewvalue
         End If
-    End Sub
+        End Set
+    End Property
     Public Sub Save(ByVal cnn As OdbcConnection)
         Dim sql As String = ""
         Dim cmd As OdbcCommand
