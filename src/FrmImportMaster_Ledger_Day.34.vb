@@ -157,6 +157,14 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
     End Sub
 
+    Private Sub cmdBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdBrowse2.Click, cmdBrowse.Click, cmdBrowse1.Click
+        If OFD.ShowDialog() = Windows.Forms.DialogResult.OK Then
+            If sender Is cmdBrowse2 Then TxtMaster.Text = OFD.FileName
+            If sender Is cmdBrowse Then TxtPath.Text = OFD.FileName
+            If sender Is cmdBrowse1 Then TxtPath1.Text = OFD.FileName
+        End If
+    End Sub
+
     Sub SetAcSettings()
         'SET LOAN A/C
         Dim RSt1 As New VallavexTable
@@ -412,6 +420,11 @@ againTaxGr:
         If Opt6.Checked = True Then
             Label1.Text = "DayBook (.pdf)"
         End If
+    End Sub
+
+    Private Sub Opt4_CheckedChanged(sender As System.Object, e As System.EventArgs) Handles Opt4.CheckedChanged, Opt5.CheckedChanged
+        If Opt4.Checked = True Then Label1.Text = "DayBook (.csv)"
+        If Opt5.Checked = True Then Label1.Text = "DayBook (.xls)"
     End Sub
 
     Private Sub Button6_Click(sender As System.Object, e As System.EventArgs)

@@ -21,4 +21,26 @@ Public Class ImportScreenTests
             frm.Dispose()
         End Try
     End Sub
+
+    <Fact>
+    Public Sub BrowseButtonsFillTheirFieldsAndOptionsNameTheDayBook()
+        Dim frm = Screen.Open("01")
+        Try
+            For Each Pair In {({"cmdBrowse2", "TxtMaster"}), ({"cmdBrowse", "TxtPath"}), ({"cmdBrowse1", "TxtPath1"})}
+                Dim Picked = IO.Path.Combine(IO.Path.GetTempPath(), Pair(1) & ".xls")
+                IO.File.WriteAllText(Picked, "")
+                Reply(Picked)
+                Member(frm, Pair(0)).PerformClick()
+                Assert.Equal(Picked, Member(frm, Pair(1)).Text)
+            Next
+            Member(frm, "Opt4").Checked = True
+            Assert.Equal("DayBook (.csv)", Member(frm, "Label1").Text)
+            Member(frm, "Opt6").Checked = True
+            Assert.Equal("DayBook (.pdf)", Member(frm, "Label1").Text)
+            Member(frm, "Opt5").Checked = True
+            Assert.Equal("DayBook (.xls)", Member(frm, "Label1").Text)
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
 End Class
