@@ -17,10 +17,10 @@ if [ -z "${DISPLAY:-}" ]; then
   sleep 1
 fi
 export MONO_IOMAP=all
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe)
+cp -u ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/* tests/bin/Release/net48/
 cd tests/bin/Release/net48
 set +e
-mono "$runner" SelviNo.Tests.dll -noshadow "$@" | tee /tmp/selvino-tests.txt
+mono xunit.console.exe SelviNo.Tests.dll -noshadow "$@" | tee /tmp/selvino-tests.txt
 set -e
 line=$(grep -E "Total: [0-9]+" /tmp/selvino-tests.txt | tail -1)
 total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
