@@ -9,8 +9,8 @@ done
 if [ -n "$need" ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq $need >/dev/null
 fi
-[ -x stubs/SqlServer/start.sh ] && stubs/SqlServer/start.sh
-dotnet build tests/SelviNo.Tests.vbproj -c Release -nologo -v q
+stubs/SqlServer/start.sh
+dotnet build tests/SelviNo.Tests.vbproj -c Release -nologo -v q -clp:ErrorsOnly
 if [ -z "${DISPLAY:-}" ]; then
   Xvfb :97 -screen 0 1280x1024x24 >/dev/null 2>&1 &
   export DISPLAY=:97
