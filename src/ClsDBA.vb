@@ -405,6 +405,21 @@ Public Class ClsDBA
         sCheck = "IF NOT EXISTS (SELECT * from sysobjects where name='" & vTbl & "' and xtype='U') "
         Call ExecuteSQL(sCheck & "CREATE TABLE " & vTbl & "([s_no]  INT IDENTITY NOT NULL ,[Code] [nVarchar] (50) NULL , [V_Mstr] [Varchar] (500)  NULL  ,[V_Tran] [nVarchar] (500) NULL, [V_TranAid] [Float]  NULL ,  [V_PSO] [Float]  NULL   ) ")
 
+        ' The standard Tally groups; the Busy import takes a group's head only from these.
+        vTbl = "Jalrivia_BSTags"
+        sCheck = "IF NOT EXISTS (SELECT * from sysobjects where name='" & vTbl & "' and xtype='U') "
+        Call ExecuteSQL(sCheck & "CREATE TABLE " & vTbl & "([TallyHead] [nvarchar] (100) NULL ) ")
+        Dim RsTag As New VallavexTable
+        RsTag.OpenTable("Select TallyHead from " & vTbl, CnnSQL)
+        If RsTag.Rows.Count = 0 Then
+            For Each TallyHead As String In {"Capital Account", "Loans (Liability)", "Current Liabilities", "Fixed Assets", "Investments", "Current Assets", "Branch / Divisions", "Misc. Expenses (ASSET)", "Suspense A/c", "Sales Accounts", "Purchase Accounts", "Direct Incomes", "Indirect Incomes", "Direct Expenses", "Indirect Expenses", _
+                                             "Reserves & Surplus", "Bank OD A/c", "Secured Loans", "Unsecured Loans", "Duties & Taxes", "Provisions", "Sundry Creditors", "Stock-in-Hand", "Deposits (Asset)", "Loans & Advances (Asset)", "Sundry Debtors", "Cash-in-Hand", "Bank Accounts"}
+                Dim TagCmd As New OdbcCommand("Insert Into " & vTbl & " (TallyHead) VALUES (?)", CnnSQL)
+                TagCmd.Parameters.AddWithValue("?", TallyHead)
+                TagCmd.ExecuteNonQuery()
+            Next
+        End If
+
         vTbl = "AccDateWiseDetail"
         sCheck = "IF NOT EXISTS (SELECT * from sysobjects where name='" & vTbl & "' and xtype='U') "
         Call ExecuteSQL(sCheck & "CREATE TABLE " & vTbl & "([s_no]  INT IDENTITY NOT NULL ,[Code] [nVarchar] (50) NULL , [AcID] [Float]  NULL , [AcName] [nVarchar] (200) NULL , [POS] [Float] NULL , [Date1] DateTime  NULL  ,[DateNo] [Float]  NULL, [AmtOp] [Float]  NULL ,  [AmtDr] [Float]  NULL ,  [AmtCr] [Float]  NULL ,  [AmtClose] [Float]  NULL ,  [DayTrans] [Float]  NULL   ) ")
@@ -708,8 +723,9 @@ Public Class ClsDBA
         ' exists on the server, and NewFlag keeps the Id of the last missing one it saw, which is
         ' the lowest missing Id above the existing one. Example: with Ids 1 to 10 and fields up to
         ' 7 present, 10, 9 and 8 fail the probe and NewFlag becomes 8; 7 passes and the loop ends.
+        ' Without the Access database (CnnMDB) there is no NEWField list and nothing is probed.
         Call ExecuteReader("SELECT D_Table,D_Field,Id,d_desc FROM NEWField WHERE D_Table IS NOT NULL AND D_Field Is NOT NULL ORDER BY id DESC", DeskLet, CnnMDB)
-        Do While DeskLet.Read()
+        Do While DeskLet IsNot Nothing AndAlso DeskLet.Read()
             If CheckField("SELECT " & DeskLet("D_Field") & " FROM " & DeskLet("D_Table") & "") Then
                 Exit Do
             Else
@@ -879,6 +895,18 @@ Public Class ClsDBA
         End If
         SQL_Connection = False
     End Function
+    ''' <summary>
+    ''' Opens CnnBulk, the SqlClient connection SqlBulkCopy writes through, on the server, database
+    ''' and login of CnnSQL (SQL_Connection reads them first), with encryption off.
+    ''' </summary>
+    Public Sub Bulk_Connection()
+        Try
+            CnnBulk.ConnectionString = "Server=" & GLSvrName & ";Database=" & GLDbName & ";User ID=" & Trim(LoginNM) & ";Password=" & Trim(LoginPwd) & ";Encrypt=False"
+            If CnnBulk.State <> ConnectionState.Open Then CnnBulk.Open()
+        Catch ex As Exception
+            MsgBox("[" & ex.Message & "]" & vbCrLf & " Error in SQL Connection.", MsgBoxStyle.Critical, GLMDATitle & ":- Information")
+        End Try
+    End Sub
     ''' <summary>
     ''' Opens CnnMDB on the Access file in the program folder.
     ''' </summary>
