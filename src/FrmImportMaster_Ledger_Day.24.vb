@@ -19,7 +19,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 ' 2018 gives 01-Apr-2017.
                 FromDate = CDate("01-Apr-" & (Mid(GLYear, 1, 4) - 1))
                 Fld = ""
-                For d As Integer = 1 To 365
+                For d As Integer = 1 To DateDiff(DateInterval.Day, FromDate, DateAdd(DateInterval.Year, 1, FromDate))
                     Dim AsOnDate As String = Format(FromDate, "dd-MMM-yyyy") 'Get Date data as 28-Nov-2017
                     Fld = Fld & "('" & GlCode & "'," & Val(RsJvUnique.Rows(i).Item("M_ID").ToString & "") & ",'" & AsOnDate & "') ,"
                     FromDate = DateAdd(DateInterval.Day, 1, FromDate)

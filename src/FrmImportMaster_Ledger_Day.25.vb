@@ -94,7 +94,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 amt1 = ObjsHT.Cells(i, 10).value
                 vdate = ObjsHT.Cells(i, 11).value
                 amt2 = ObjsHT.Cells(i, 7).value
-                If Not IsNothing(ObjsHT.Cells(i, 5).value) Then
+                If Not IsNothing(ObjsHT.Cells(i, 5).value) And strDtFrom = "DMY" Then
+                    CashBank = "'" & Mid(ObjsHT.Cells(i, 5).value, 1, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 4, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4) & "'"
+                ElseIf Not IsNothing(ObjsHT.Cells(i, 5).value) Then
                     CashBank = "'" & Replace(Mid(ObjsHT.Cells(i, 5).value, 4, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 1, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4), "'", "''") & "'"
                 Else
                     CashBank = "NULL"
