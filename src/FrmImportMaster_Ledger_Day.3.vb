@@ -14,7 +14,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from ProcessTable Where Proc_Comp='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
-        ExecuteSQL("Delete from Trvchr" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
+        ExecuteSQL("Delete from Trvchr_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from setup Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from AccDateWiseDetail where  code = '" & Trim(GlCode) & "'", CnnSQL)
         ExecuteSQL("Delete from AccSmry where  code = '" & Trim(GlCode) & "'", CnnSQL)
@@ -54,6 +54,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If Trim(CSVLine(2)) = "Master" Then
                     MasterAdded = True
                     strline = objReader.ReadLine()
+                    CSVLine = Split(Replace(strline, "'", ""), ",")
                     Exit Do
                 End If
                 If MasterAdded = True Then Exit Do

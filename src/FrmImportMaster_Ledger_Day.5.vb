@@ -118,7 +118,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim vchRefDt As String = ""
         Dim vchEnteredBY As String = ""
 
-        string_arr = File.ReadAllLines(Application.StartupPath & "\DataMigration.csv")
+        string_arr = File.ReadAllLines(Application.StartupPath & "\WingsDayBook.csv")
 
         Pb1.Visible = True
         Pb1.Maximum = string_arr.Length + 1
@@ -130,6 +130,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         dts.Columns.Add("code", Type.GetType("System.String"))
         dts.Columns.Add("name", Type.GetType("System.String"))
         dts.Columns.Add("Amount", Type.GetType("System.Double"))
+        dts.Columns.Add("type", Type.GetType("System.Boolean"))
         dts.Columns.Add("date1", Type.GetType("System.DateTime"))
         dts.Columns.Add("vno", Type.GetType("System.Double"))
         dts.Columns.Add("U_Desc2", Type.GetType("System.String"))
@@ -235,6 +236,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 dtr1("code") = GlCode
                 dtr1("name") = Replace(Replace(vaPrtyName1, "'", ""), "|", "\")
                 dtr1("Amount") = VDtl1
+                dtr1("type") = True
                 dtr1("date1") = FileDate
                 dtr1("vno") = Val(LW_OrgVouNo)
                 dtr1("U_Desc2") = Replace(lpStrDate, "'", "")
@@ -264,6 +266,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
             copy.ColumnMappings.Add("code", "code")
             copy.ColumnMappings.Add("name", "name")
             copy.ColumnMappings.Add("Amount", "Amount")
+            copy.ColumnMappings.Add("type", "type")
             copy.ColumnMappings.Add("date1", "date1")
             copy.ColumnMappings.Add("vno", "vno")
             copy.ColumnMappings.Add("U_Desc2", "U_Desc2")

@@ -14,6 +14,7 @@ Public Module Company
         GLEd_Date = #3/31/2024#
         GLAss_Yr = "2024-25"
         Call New ClsDBA().Create_Tables()
+        Call New ClsDBA().Alter_Tables()
         For Each Table In {"Maacct", "Maacct2", "Maacct22", "Trvchr", "AccSmry", "AccDateWiseDetail", "VoucherTypeLink", "TallyData", "M_Misc", "U_Misc"}
             ExecuteSQL("Delete from " & Table & " Where Code='" & Code & "'", CnnSQL)
         Next

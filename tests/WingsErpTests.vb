@@ -1,0 +1,80 @@
+''' <summary>
+''' WingsERP (04): the account list and the day book made in tests/data/wings, imported through the
+''' import button in the xls (Opt1) and the CSV (Opt2) format, then the finishing steps of No.
+''' </summary>
+Public Class WingsErpTests
+
+    ''' <summary>A copy of an input workbook (the readers save over the file they read).</summary>
+    Private Shared Function Input(ByVal name As String) As String
+        Dim Copy = IO.Path.Combine(IO.Path.GetTempPath(), name)
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "../../../data/wings", name), Copy, True)
+        Return Copy
+    End Function
+
+    ''' <summary>Presses Import with the option and paths set, answers Yes, then finishes as No does.</summary>
+    Private Shared Function Import(ByVal opt As String, ByVal master As String, ByVal dayBook As String, ByVal ParamArray replies() As String) As FrmImportMaster_Ledger_Day
+        Company.Prepare()
+        Shown.Clear()
+        Dim frm = Screen.Open("04")
+        Member(frm, opt).Checked = True
+        Member(frm, "TxtMaster").Text = If(master = "", "", Input(master))
+        Member(frm, "TxtPath1").Text = Input(dayBook)
+        Reply(replies)
+        Member(frm, "CmdOk").PerformClick()
+        CallPrivate(frm, "Update_ClosingBalance")
+        CallPrivate(frm, "Create_DateWiseCashBankAc_New")
+        Return frm
+    End Function
+
+    Private Shared Function Closing() As String
+        Return String.Join(";", Rows("Select Name, Amount1 from Maacct_T01 Where Code='T01' Order by Name").Rows.Cast(Of DataRow).Select(Function(r) r("Name") & "=" & Val(r("Amount1") & "")))
+    End Function
+
+    <Fact>
+    Public Sub XlsFormatImportsTheAccountTreeAndTheDayBook()
+        Dim frm = Import("Opt1", "WingsAccounts.xls", "WingsDayBook.xls", "Yes")
+        Try
+            Assert.Equal("Cash-in-hand<Current Assets", String.Join(",", Rows("Select Name, Parent from Maacct2 Where Code='T01' and Name='Cash-in-hand'").Rows.Cast(Of DataRow).Select(Function(r) r("Name") & "<" & r("Parent"))))
+            Assert.Equal(10, Rows("Select * from Maacct2 Where Code='T01'").Rows.Count)
+            Assert.Equal("Bank Accounts", Rows("Select m.Name from Maacct_T01 a, Maacct2 m Where a.Code='T01' and m.Code='T01' and m.Pos=a.Pos and a.Name='State Bank of India'").Rows(0)(0))
+            Dim Lines = Rows("Select Name, Amount, Date1, Vno, U_Desc2, Narr from Trvchr_T01 Where Code='T01' and Name='Gupta Suppliers' Order by M_Id")
+            Assert.Equal(19, Rows("Select * from Trvchr_T01 Where Code='T01'").Rows.Count)
+            Assert.Equal({-15000.0, 10000.0}, Lines.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Amount"))))
+            Assert.Equal(#6/15/2023#, Lines.Rows(1)("Date1"))
+            Assert.Equal({"5", "Paid to Gupta Suppliers, cheque 556677", "B002"}, {Lines.Rows(1)("Vno") & "", Lines.Rows(1)("U_Desc2") & "", Lines.Rows(1)("Narr") & ""})
+            Assert.Equal("Journal", Rows("Select V_Mstr from VoucherTypeLink Where Code='T01' and V_Tran='Journal'").Rows(0)(0))
+            Assert.Equal("Cash=18500;Electricity Charges=3700;Gupta Suppliers=-10000;Proprietor Capital=-45000;Purchases=15000;Rent=9000;Sales=-45000;Sharma Traders=25000;State Bank of India=28800", Closing())
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub CsvFormatImportsTheMasterListAndBulkCopiesTheDayBook()
+        Dim frm = Import("Opt2", "WingsAccountMaster.xls", "WingsDayBook.xls", "Yes")
+        Try
+            Assert.Equal("Sundry Creditors<Current Liabilities", String.Join(",", Rows("Select Name, Parent from Maacct2 Where Code='T01' and Name='Sundry Creditors'").Rows.Cast(Of DataRow).Select(Function(r) r("Name") & "<" & r("Parent"))))
+            Assert.Equal(8, Rows("Select * from Maacct_T01 Where Code='T01'").Rows.Count)
+            Dim Lines = Rows("Select Name, Amount, Date1, Vno, U_Desc2, Narr from Trvchr_T01 Where Code='T01' and Name='Gupta Suppliers' Order by M_Id")
+            Assert.Equal(19, Rows("Select * from Trvchr_T01 Where Code='T01'").Rows.Count)
+            Assert.Equal({-15000.0, 10000.0}, Lines.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Amount"))))
+            Assert.Equal(#6/15/2023#, Lines.Rows(1)("Date1"))
+            Assert.Equal({"6", "Paid to Gupta Suppliers  cheque 556677", "B002"}, {Lines.Rows(1)("Vno") & "", Lines.Rows(1)("U_Desc2") & "", Lines.Rows(1)("Narr") & ""})
+            Assert.Equal(1, Rows("Select * from VoucherTypeLink Where Code='T01'").Rows.Count)
+            Assert.Equal("Cash=6500;Electricity Charges=3700;Gupta Suppliers=-5000;Purchases=15000;Rent=9000;Sales=-45000;Sharma Traders=17000;State Bank of India=-1200", Closing())
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub XlsDayBookRefusesAVoucherOutsideTheYear()
+        Dim frm = Import("Opt1", "", "WingsDayBookNextYear.xls", "OK", "Yes")
+        Try
+            Assert.Contains("Please Select Correct Day Book for Corrent Finincial Year...", Shown)
+            Assert.Equal(0, Rows("Select * from Trvchr_T01 Where Code='T01'").Rows.Count)
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
+End Class
