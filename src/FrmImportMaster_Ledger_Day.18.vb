@@ -158,7 +158,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         DGV4.Columns(2).Width = 120
         DGV4.Columns(3).Width = 120
         DGV4.Columns(4).Width = 50
-        DGV4.Columns(5).Width = 0
+        DGV4.Columns(5).Width = 5
         DGV4.Columns(6).Width = 200
         DGV4.Columns(1).Width = DGV4.Width - DGV4.Columns(0).Width - DGV4.Columns(2).Width - DGV4.Columns(3).Width - DGV4.Columns(4).Width - DGV4.Columns(5).Width - DGV4.Columns(6).Width - 12
         DGV4.AllowUserToAddRows = False

@@ -12,12 +12,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
         DGV5.Columns.Add("Text1", "Text1")
         DGV5.Columns.Add("Text2", "Text2")
         DGV5.Columns.Add("Text3", "Text3")
-        DGV5.Columns(0).Width = 0
+        DGV5.Columns(0).Width = 5
         DGV5.Columns(0).Visible = False
         DGV5.Columns(2).Width = 120
         DGV5.Columns(3).Width = 120
-        ' The Name column takes the remaining width. For example, a 600-pixel grid gives 600 - 0 -
-        ' 120 - 120 - 12 = 348.
+        ' The Name column takes the remaining width. For example, a 600-pixel grid gives 600 - 5 -
+        ' 120 - 120 - 12 = 343.
         DGV5.Columns(1).Width = DGV5.Width - DGV5.Columns(0).Width - DGV5.Columns(2).Width - DGV5.Columns(3).Width - 12
         DGV5.AllowUserToAddRows = False
         DGV5.AllowUserToResizeColumns = True

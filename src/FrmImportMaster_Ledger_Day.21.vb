@@ -12,8 +12,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ' Set before the Name column width below, which reads these.
         DGV6.Columns(2).Width = 120
         DGV6.Columns(3).Width = 120
-        ' Name fills the width left after columns 0, 2 and 3, less 12.
-        DGV6.Columns(1).Width = DGV6.Width - DGV6.Columns(0).Width - DGV6.Columns(2).Width - DGV6.Columns(3).Width - 12
+        ' Name fills the width left after columns 0, 2 and 3, less 12, and at least its minimum
+        ' width (Windows takes the minimum for a smaller width; Mono throws).
+        DGV6.Columns(1).Width = Math.Max(DGV6.Columns(1).MinimumWidth, DGV6.Width - DGV6.Columns(0).Width - DGV6.Columns(2).Width - DGV6.Columns(3).Width - 12)
         DGV6.AllowUserToAddRows = False
     End Sub
 

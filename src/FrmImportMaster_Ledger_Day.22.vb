@@ -239,22 +239,23 @@ Partial Public Class FrmImportMaster_Ledger_Day
         PB3.Visible = True
         For i = 0 To DGV4.Rows.Count - 1
             If DGV4.Rows(i).Cells(4).Value & "" <> "" Then
-                RTab.OpenTable("Select * from Maacct2 Where upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
+                RTab.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
                 If RTab.Rows.Count = 0 Then
                     ExecuteSQL("Insert Into Maacct2 (Name,POS,Code) VALUES ( '" & Replace(Trim(DGV4.Rows(i).Cells(0).Value), "'", "") & "'," & p_id & ",'" & GlCode & "')", CnnSQL)
+                    Dim GrpPos As Double = p_id
                     For K = 0 To DGV6.Rows.Count - 1
                         If Replace(UCase(Trim(DGV6.Rows(K).Cells(1).Value)), "'", "") = Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") Then
                             Dim f As Byte = 0
                             For L = K To 0 Step -1
                                 If Val(DGV6.Rows(L).Cells(0).Value) < Val(DGV6.Rows(K).Cells(0).Value) Then
                                     Dim RTAB2 As New VallavexTable
-                                    RTAB2.OpenTable("Select * from  Maacct2 Where  upper(rtrim(Name))='" & Replace(UCase(Trim(DGV6.Rows(L).Cells(1).Value)), "'", "") & "'", CnnSQL)
+                                    RTAB2.OpenTable("Select * from  Maacct2 Where Code='" & GlCode & "' and upper(rtrim(Name))='" & Replace(UCase(Trim(DGV6.Rows(L).Cells(1).Value)), "'", "") & "'", CnnSQL)
                                     If RTAB2.Rows.Count = 0 Then
                                         p_id = p_id + 1
                                         ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(Trim(DGV6.Rows(L).Cells(1).Value), "'", "") & "'," & p_id & ",'" & GlCode & "','" & IIf(Replace(Trim(DGV6.Rows(L).Cells(1).Value), "'", "") <> Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), "") & "')", CnnSQL)
                                     End If
                                 ElseIf Val(DGV6.Rows(L).Cells(0).Value) = Val(DGV6.Rows(K).Cells(0).Value) And f = 0 Then
-                                    ExecuteSQL("Update  Maacct2 Set Parent='" & Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", "") & "' Where Name='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
+                                    ExecuteSQL("Update  Maacct2 Set Parent='" & Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", "") & "' Where Code='" & GlCode & "' and Name='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
                                     f = 1
                                 End If
                             Next
@@ -269,9 +270,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Dim RTD As New VallavexTable
                     RTD.OpenTable("Select * from Maacct_" & GlCode & " Where  upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(1).Value)), "'", "") & "'", CnnSQL)
                     If RTD.Rows.Count > 0 Then
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & m_id & ",'" & Replace(Trim(DGV4.Rows(i).Cells(1).Value), "'", "") & " [" & Replace(Trim(DGV4.Rows(i).Cells(0).Value), "'", "") & "]'," & p_id & ",'" & GlCode & "'," & TotAmt & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & m_id & ",'" & Replace(Trim(DGV4.Rows(i).Cells(1).Value), "'", "") & " [" & Replace(Trim(DGV4.Rows(i).Cells(0).Value), "'", "") & "]'," & GrpPos & ",'" & GlCode & "'," & TotAmt & ")", CnnSQL)
                     Else
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & m_id & ",'" & Replace(Trim(DGV4.Rows(i).Cells(1).Value), "'", "") & "'," & p_id & ",'" & GlCode & "'," & TotAmt & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & m_id & ",'" & Replace(Trim(DGV4.Rows(i).Cells(1).Value), "'", "") & "'," & GrpPos & ",'" & GlCode & "'," & TotAmt & ")", CnnSQL)
                     End If
                     p_id = p_id + 1
                     m_id = m_id + 1

@@ -27,7 +27,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim L As Double
         L = 13
         PB2.Maximum = xlws.UsedRange.Rows.Count
-        PB2.Minimum = 14
+        PB2.Minimum = L
         PB2.Visible = True
         Dim Par As String = ""
         Dim I As Integer
