@@ -148,7 +148,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Else
 
                     varPosi = Array.IndexOf(TAcc, Trim(tPNO))
-                    If varPosi > 0 Then
+                    If varPosi >= 0 Then
                         ReDim str_field(11)
                         str_field(0) = test
                         str_field(1) = "("

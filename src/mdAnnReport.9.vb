@@ -6,11 +6,12 @@ Partial Module mdAnnReport
     Private Function FillReportTable(ByVal AnnType As String, ByVal FormText As String) As Boolean
         Select Case UCase(AnnType)
             Case "ANN_IT"
+                ' The purchase/sale rows (F100 "ANN_IT_SUB") go in the same dTable: SetSubReport
+                ' gives it to Rpt_FixAssets_IT_Sub.rpt too.
                 FillReport("I")
-            Case "ANN_FT"
-                FillReport("F")
-            Case "ANN_IT_SUB"
                 FillRepANN_IT_SUB("I")
+            Case "ANN_FT"
+                FillReport("G")
             Case "ANN_PARTREMU"
                 FILL_ParRemu(FormText)
         End Select
