@@ -26,8 +26,9 @@ Public Class ImportScreenTests
     Public Sub BrowseButtonsFillTheirFieldsAndOptionsNameTheDayBook()
         Dim frm = Screen.Open("01")
         Try
+            Dim Folder = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "SelviNoBrowse")).FullName
             For Each Pair In {({"cmdBrowse2", "TxtMaster"}), ({"cmdBrowse", "TxtPath"}), ({"cmdBrowse1", "TxtPath1"})}
-                Dim Picked = IO.Path.Combine(IO.Path.GetTempPath(), Pair(1) & ".xls")
+                Dim Picked = IO.Path.Combine(Folder, Pair(1) & ".xls")
                 IO.File.WriteAllText(Picked, "")
                 Reply(Picked)
                 Member(frm, Pair(0)).PerformClick()

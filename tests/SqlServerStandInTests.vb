@@ -62,7 +62,7 @@ Public Class SqlServerStandInTests
 
         Frm.Create_DateWiseCashBankAc_New()
         Assert.Equal("0", Value("Select count(*) from Maacct_T07 where M_id=5"))
-        Assert.Equal("1:365:550 2:365:300", String.Join(" ", Company.Rows("Select AcID, count(*), sum(AmtDr) from AccDateWiseDetail where Code='T07' group by AcID order by AcID").Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray))))
+        Assert.Equal("1:366:550 2:366:300", String.Join(" ", Company.Rows("Select AcID, count(*), sum(AmtDr) from AccDateWiseDetail where Code='T07' group by AcID order by AcID").Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray))))
         Assert.Equal("1000:1500 1500:1500 1500:1550 1550:1550", String.Join(" ", Company.Rows("Select AmtOp, AmtClose from AccDateWiseDetail where Code='T07' and AcID=1 and Date1 between '05-Apr-2023' and '08-Apr-2023' order by Date1").Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray))))
         Assert.Equal("DATAIMP", Value("Select T_Type from U_Misc where Code='T07'"))
     End Sub

@@ -93,3 +93,29 @@ BEGIN
   CREATE OPERATOR public.= (LEFTARG = timestamp, RIGHTARG = citext, FUNCTION = public.ss_ts_eq, NEGATOR = OPERATOR(public.<>));
   CREATE OPERATOR public.<> (LEFTARG = timestamp, RIGHTARG = citext, FUNCTION = public.ss_ts_ne, NEGATOR = OPERATOR(public.=));
 END $$;
+
+-- SQL Server ignores trailing spaces when it compares text (=, IN, DISTINCT, GROUP BY, joins).
+-- Here text is stored without them: every table gets a trigger that trims them on the way in.
+CREATE OR REPLACE FUNCTION public.ss_rtrim_row() RETURNS trigger LANGUAGE plpgsql AS $$
+BEGIN
+  NEW := jsonb_populate_record(NEW, (SELECT jsonb_object_agg(key, CASE WHEN jsonb_typeof(value) = 'string'
+    THEN to_jsonb(rtrim(value #>> '{}', ' ')) ELSE value END) FROM jsonb_each(to_jsonb(NEW))));
+  RETURN NEW;
+END $$;
+CREATE OR REPLACE FUNCTION public.ss_add_rtrim(tbl regclass) RETURNS void LANGUAGE plpgsql AS $$
+BEGIN
+  IF NOT EXISTS (SELECT 1 FROM pg_trigger WHERE tgrelid = tbl AND tgname = 'ss_rtrim') THEN
+    EXECUTE format('CREATE TRIGGER ss_rtrim BEFORE INSERT OR UPDATE ON %s FOR EACH ROW EXECUTE FUNCTION public.ss_rtrim_row()', tbl);
+  END IF;
+END $$;
+CREATE OR REPLACE FUNCTION public.ss_new_tables() RETURNS event_trigger LANGUAGE plpgsql AS $$
+BEGIN
+  PERFORM public.ss_add_rtrim(objid::regclass) FROM pg_event_trigger_ddl_commands() WHERE object_type = 'table';
+END $$;
+DROP EVENT TRIGGER IF EXISTS ss_new_tables;
+CREATE EVENT TRIGGER ss_new_tables ON ddl_command_end WHEN TAG IN ('CREATE TABLE', 'SELECT INTO', 'CREATE TABLE AS')
+  EXECUTE FUNCTION public.ss_new_tables();
+DO $$BEGIN
+  PERFORM public.ss_add_rtrim(c.oid::regclass) FROM pg_class c JOIN pg_namespace n ON n.oid = c.relnamespace
+    WHERE c.relkind = 'r' AND n.nspname IN ('dbo', 'public');
+END $$;
