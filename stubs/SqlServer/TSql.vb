@@ -140,7 +140,9 @@ Public Module TSql
         If Tok(t, i) <> "EXISTS" Then Return Txt(Common(t, False))
         Dim p = Nx(t, i), q = Close(t, p)
         Dim cond = Txt(Common(Sub_(t, p, q + 1), False))
-        Dim body = Stmt(Sub_(t, q + 1, t.Count))
+        ' EXECUTE takes no SELECT ... INTO: the table is made with CREATE TABLE ... AS instead.
+        Dim body = Text.RegularExpressions.Regex.Replace(Stmt(Sub_(t, q + 1, t.Count)), "^\s*SELECT\s+(.*?)\s+INTO\s+(\S+)\s+(FROM\s.*)$",
+                                                         "CREATE TABLE $2 AS SELECT $1 $3", Text.RegularExpressions.RegexOptions.IgnoreCase Or Text.RegularExpressions.RegexOptions.Singleline)
         Return "DO $ss$BEGIN IF " & If(neg, "NOT ", "") & "EXISTS " & cond & " THEN EXECUTE $sb$" & body &
                "$sb$; END IF; END$ss$"
     End Function
