@@ -646,6 +646,11 @@ Public Class ClsDBA
 
         Call ExecuteSQL("ALTER TABLE CentPlantSaleData Alter Column PoNO  nvarchar(50)")
         Call ExecuteSQL("ALTER TABLE CentPlantPurData Alter Column PoNO  nvarchar(50)")
+        ' Update_ClosingBalance gives these rows the voucher kind of their voucher number.
+        For Each CentPlant As String In {"CentPlantSaleData", "CentPlantPurData"}
+            Add_NewFields("Vno", CentPlant, "Float")
+            Add_NewFields("VTypeMstr", CentPlant, "nvarchar(50)")
+        Next
 
         ' A per-company table named from GlCode. Its constraint names carry the same suffix, which
         ' keeps them unique across companies.
