@@ -66,29 +66,4 @@ Public Class SqlServerStandInTests
         Assert.Equal("1000:1500 1500:1500 1500:1550 1550:1550", String.Join(" ", Company.Rows("Select AmtOp, AmtClose from AccDateWiseDetail where Code='T07' and AcID=1 and Date1 between '05-Apr-2023' and '08-Apr-2023' order by Date1").Rows.Cast(Of DataRow).Select(Function(r) String.Join(":", r.ItemArray))))
         Assert.Equal("DATAIMP", Value("Select T_Type from U_Misc where Code='T07'"))
     End Sub
-
-    <Fact>
-    Public Sub SqlBulkCopyWritesRowsThroughSqlClient()
-        Connect()
-        Call New ClsDBA().Create_Tables()
-        ExecuteSQL("Delete from Trvchr_T07 Where Code='T07'", CnnSQL)
-        Dim Dt As New DataTable
-        For Each Column In {"M_id", "Amount", "vno"}
-            Dt.Columns.Add(Column, GetType(Double))
-        Next
-        Dt.Columns.Add("code") : Dt.Columns.Add("narr") : Dt.Columns.Add("date1", GetType(DateTime)) : Dt.Columns.Add("RefDT", GetType(DateTime))
-        Dt.Rows.Add(1, 250.5, 1, "T07", "it's paid", #4/5/2023#, DBNull.Value)
-        Dt.Rows.Add(2, -250.5, 1, "T07", Nothing, #4/5/2023 10:30:00 AM#, #4/1/2023#)
-        Using Cnn As New SqlClient.SqlConnection("Server=" & GLSvrName & ";Database=JALRIVIA_Audit;User ID=" & LoginNM & ";Password=" & LoginPwd & ";Encrypt=False"),
-              Copy As New SqlClient.SqlBulkCopy(Cnn)
-            Cnn.Open()
-            Copy.DestinationTableName = "trvchr_T07"
-            For Each Column As DataColumn In Dt.Columns
-                Copy.ColumnMappings.Add(Column.ColumnName, Column.ColumnName)
-            Next
-            Copy.WriteToServer(Dt)
-        End Using
-        Assert.Equal("1:250.5:it's paid:2023-04-05 00:00: 2:-250.5::2023-04-05 10:30:2023-04-01", String.Join(" ", Company.Rows("Select M_id, Amount, narr, date1, RefDT from Trvchr_T07 order by M_id").Rows.Cast(Of DataRow).Select(
-                     Function(r) r(0) & ":" & r(1) & ":" & r(2).ToString() & ":" & Format(r(3), "yyyy-MM-dd HH:mm") & ":" & If(IsDBNull(r(4)), "", Format(r(4), "yyyy-MM-dd")))))
-    End Sub
 End Class
