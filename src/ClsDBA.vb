@@ -414,9 +414,7 @@ Public Class ClsDBA
         If RsTag.Rows.Count = 0 Then
             For Each TallyHead As String In {"Capital Account", "Loans (Liability)", "Current Liabilities", "Fixed Assets", "Investments", "Current Assets", "Branch / Divisions", "Misc. Expenses (ASSET)", "Suspense A/c", "Sales Accounts", "Purchase Accounts", "Direct Incomes", "Indirect Incomes", "Direct Expenses", "Indirect Expenses", _
                                              "Reserves & Surplus", "Bank OD A/c", "Secured Loans", "Unsecured Loans", "Duties & Taxes", "Provisions", "Sundry Creditors", "Stock-in-Hand", "Deposits (Asset)", "Loans & Advances (Asset)", "Sundry Debtors", "Cash-in-Hand", "Bank Accounts"}
-                Dim TagCmd As New OdbcCommand("Insert Into " & vTbl & " (TallyHead) VALUES (?)", CnnSQL)
-                TagCmd.Parameters.AddWithValue("?", TallyHead)
-                TagCmd.ExecuteNonQuery()
+                ParamCommand("Insert Into " & vTbl & " (TallyHead) VALUES (?)", TallyHead).ExecuteNonQuery()
             Next
         End If
 

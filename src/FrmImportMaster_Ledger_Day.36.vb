@@ -51,13 +51,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
     ' reading, the summary and the group settings (Maacct22, which gives cash and bank accounts
     ' their day-wise balances on finishing).
     Private Sub FarVisionDayBook(ByVal Lines As List(Of String()))
-        Dim Rd As Odbc.OdbcDataReader = FVCommand("SELECT count(*), isnull(max(M_id),0), isnull(max(vno),0) FROM trvchr_" & GlCode & " WHERE code=?", GlCode).ExecuteReader()
+        Dim Rd As Odbc.OdbcDataReader = ParamCommand("SELECT count(*), isnull(max(M_id),0), isnull(max(vno),0) FROM trvchr_" & GlCode & " WHERE code=?", GlCode).ExecuteReader()
         Rd.Read()
         Dim Found As Boolean = Rd(0) > 0, Id As Double = Rd(1), Vno As Double = Rd(2)
         Rd.Close()
         If Found Then
             If MsgBox("Do you want to clear Daybook first.", MsgBoxStyle.Question + MsgBoxStyle.YesNo, GLMDATitle & " - Question") = MsgBoxResult.Yes Then
-                FVCommand("DELETE from trvchr_" & GlCode & " where code=?", GlCode).ExecuteNonQuery()
+                ParamCommand("DELETE from trvchr_" & GlCode & " where code=?", GlCode).ExecuteNonQuery()
                 Id = 0
                 Vno = 0
             End If
@@ -84,20 +84,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
             If UCase(Trim(F(0) & "")) = "DATE" Then Head = True
         Next
         For Each R In Rows
-            FVCommand("INSERT INTO trvchr_" & GlCode & " (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,Narr,OrgVno) values (?,?,?,?,1,?,?,?,?,?,?)", R).ExecuteNonQuery()
+            ParamCommand("INSERT INTO trvchr_" & GlCode & " (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,Narr,OrgVno) values (?,?,?,?,1,?,?,?,?,?,?)", R).ExecuteNonQuery()
         Next
 
-        FVCommand("Delete from VoucherTypeLink where Code=?", GlCode).ExecuteNonQuery()
-        FVCommand("Insert Into VoucherTypeLink (Code,V_Mstr,V_Tran) Select Distinct code,V_Type,V_Type from trvchr_" & GlCode & " Where code=?", GlCode).ExecuteNonQuery()
-        FVCommand("UPDATE trvchr_" & GlCode & " SET OrgVType=V_Type WHERE code=?", GlCode).ExecuteNonQuery()
+        ParamCommand("Delete from VoucherTypeLink where Code=?", GlCode).ExecuteNonQuery()
+        ParamCommand("Insert Into VoucherTypeLink (Code,V_Mstr,V_Tran) Select Distinct code,V_Type,V_Type from trvchr_" & GlCode & " Where code=?", GlCode).ExecuteNonQuery()
+        ParamCommand("UPDATE trvchr_" & GlCode & " SET OrgVType=V_Type WHERE code=?", GlCode).ExecuteNonQuery()
         Fill_AccSmry()
         SetAcSettings()
     End Sub
-
-    Private Function FVCommand(ByVal Sql As String, ByVal ParamArray Values() As Object) As Odbc.OdbcCommand
-        FVCommand = New Odbc.OdbcCommand(Sql, CnnSQL)
-        For Each V In Values
-            FVCommand.Parameters.AddWithValue("?", V)
-        Next
-    End Function
 End Class

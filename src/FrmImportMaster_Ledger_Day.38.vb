@@ -16,8 +16,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         rs.Dispose()
 
-        Dim cmd As New Odbc.OdbcCommand("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,AccountID,OrgVno) values(?,?,?,?,1,?,?,?,?,?,?)", CnnSQL)
-
         Pb1.Minimum = 0
         Pb1.Maximum = 10000
         Pb1.Visible = True
@@ -46,18 +44,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
             ElseIf InStr(ln, "</VOUCHER>", CompareMethod.Binary) > 0 Then
                 VchNo = VchNo + 1
                 For Each E In Ent
-                    cmd.Parameters.Clear()
-                    cmd.Parameters.AddWithValue("?", DayID)
-                    cmd.Parameters.AddWithValue("?", GlCode)
-                    cmd.Parameters.AddWithValue("?", E(0))
-                    cmd.Parameters.AddWithValue("?", -Val(E(1)))
-                    cmd.Parameters.AddWithValue("?", DateSerial(Val(Mid(VDate, 1, 4)), Val(Mid(VDate, 5, 2)), Val(Mid(VDate, 7, 2))))
-                    cmd.Parameters.AddWithValue("?", VchNo)
-                    cmd.Parameters.AddWithValue("?", Narr)
-                    cmd.Parameters.AddWithValue("?", VType)
-                    cmd.Parameters.AddWithValue("?", GetAccID(E(0)))
-                    cmd.Parameters.AddWithValue("?", VNo)
-                    cmd.ExecuteNonQuery()
+                    ParamCommand("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,AccountID,OrgVno) values(?,?,?,?,1,?,?,?,?,?,?)",
+                                 DayID, GlCode, E(0), -Val(E(1)), DateSerial(Val(Mid(VDate, 1, 4)), Val(Mid(VDate, 5, 2)), Val(Mid(VDate, 7, 2))), VchNo, Narr, VType, GetAccID(E(0)), VNo).ExecuteNonQuery()
                     DayID = DayID + 1
                 Next
                 Ent.Clear()
@@ -67,7 +55,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
             End If
         End While
         reader.Close()
-        cmd.Dispose()
         Pb1.Value = Pb1.Maximum
         Pb1.Refresh()
     End Sub

@@ -125,6 +125,14 @@ Module ModMain
         End Try
     End Sub
 
+    ''' <summary>A command on CnnSQL whose ? marks take the values, in order.</summary>
+    Function ParamCommand(ByVal Qry As String, ByVal ParamArray Values() As Object) As OdbcCommand
+        ParamCommand = New OdbcCommand(Qry, CnnSQL)
+        For Each Value In Values
+            ParamCommand.Parameters.AddWithValue("?", Value)
+        Next
+    End Function
+
     Sub ExecuteSQL(ByVal Qry As String, ByVal cnn As OdbcConnection) ' Execute a SQL
         Dim Cmd As OdbcCommand
         Try

@@ -29,14 +29,10 @@ Namespace My
         End Sub
 
         ''' <summary>The first row of a query whose ? marks take the values, or Nothing.</summary>
-        Private Function ReadRow(ByVal Sql As String, ByVal ParamArray Values() As String) As DataRow
+        Private Function ReadRow(ByVal Sql As String, ByVal ParamArray Values() As Object) As DataRow
             Dim Tbl As New DataTable
-            Dim Cmd As New Odbc.OdbcCommand(Sql, CnnSQL)
-            For Each Value As String In Values
-                Cmd.Parameters.AddWithValue("?", Value)
-            Next
             Try
-                Call New Odbc.OdbcDataAdapter(Cmd).Fill(Tbl)
+                Call New Odbc.OdbcDataAdapter(ParamCommand(Sql, Values)).Fill(Tbl)
             Catch ex As Exception
             End Try
             If Tbl.Rows.Count = 0 Then Return Nothing
