@@ -50,7 +50,7 @@ Public Class WingsErpTests
     End Sub
 
     <Fact>
-    Public Sub CsvFormatImportsTheMasterListAndBulkCopiesTheDayBook()
+    Public Sub CsvFormatImportsTheMasterListAndBulkCopiesTheDayBookInTwoParts()
         Dim frm = Import("Opt2", "WingsAccountMaster.xls", "WingsDayBook.xls", "Yes")
         Try
             Assert.Equal("Sundry Creditors<Current Liabilities", String.Join(",", Rows("Select Name, Parent from Maacct2 Where Code='T01' and Name='Sundry Creditors'").Rows.Cast(Of DataRow).Select(Function(r) r("Name") & "<" & r("Parent"))))
@@ -62,6 +62,13 @@ Public Class WingsErpTests
             Assert.Equal({"6", "Paid to Gupta Suppliers  cheque 556677", "B002"}, {Lines.Rows(1)("Vno") & "", Lines.Rows(1)("U_Desc2") & "", Lines.Rows(1)("Narr") & ""})
             Assert.Equal(1, Rows("Select * from VoucherTypeLink Where Code='T01'").Rows.Count)
             Assert.Equal("Cash=6500;Electricity Charges=3700;Gupta Suppliers=-5000;Purchases=15000;Rent=9000;Sales=-45000;Sharma Traders=17000;State Bank of India=-1200", Closing())
+            ' The next part, keeping the first (No to "clear Daybook first"), through the same CnnBulk.
+            Member(frm, "TxtPath1").Text = Input("WingsDayBookPart2.xls")
+            Reply("No", "Yes")
+            Member(frm, "CmdOk").PerformClick()
+            CallPrivate(frm, "Update_ClosingBalance")
+            Assert.Equal(23, Rows("Select * from Trvchr_T01 Where Code='T01'").Rows.Count)
+            Assert.Equal("Cash=10500;Electricity Charges=3700;Gupta Suppliers=-5000;Purchases=15000;Rent=9000;Sales=-49000;Sharma Traders=10000;State Bank of India=5800", Closing())
         Finally
             frm.Dispose()
         End Try

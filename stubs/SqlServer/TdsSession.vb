@@ -46,6 +46,7 @@ Public Class TdsSession
                     Case &H10 : Login(p, w)
                     Case &H1 : Batch(Encoding.Unicode.GetString(p, BitConverter.ToInt32(p, 0), p.Length - BitConverter.ToInt32(p, 0)), w)
                     Case &H7 : Bulk(p, w)
+                    Case &H6 : Done(w, &H20, 0) ' attention: acknowledged
                     Case Else : Done(w, 0, 0)
                 End Select
             Catch ex As Exception

@@ -11,7 +11,7 @@ PGBIN=/usr/lib/postgresql/15/bin
 PGPORT=5433
 LOG="${SELVINO_PROXY_LOG:-$HERE/proxy.log}"
 PWD_SA=SelviNo2024
-DRIVER=/usr/lib/x86_64-linux-gnu/odbc/psqlodbcw.so
+DRIVER="$(dpkg -L odbc-postgresql | grep '/psqlodbcw\.so$')" # the machine's own multiarch folder
 
 asdb() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
 export PGOPTIONS="-c client_min_messages=warning"
