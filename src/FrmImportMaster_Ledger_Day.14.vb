@@ -147,6 +147,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         End If
 
+        If Len(Day_Query1) > 0 Then
+            Day_Query1 = Mid(Day_Query1, 1, Len(Day_Query1) - 1)
+            strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Day_Query1 & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
+        End If
         ExecuteSQL(strInsert2, ModMain.CnnSQL)
 
         trvchrrs.OpenTable("SELECT DISTINCT  V_Type aa FROM trvchr_" & ModMain.GlCode & "  WHERE code ='" & ModMain.GlCode & "'  ORDER BY aa", ModMain.CnnSQL)

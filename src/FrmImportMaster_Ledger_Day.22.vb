@@ -255,7 +255,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                                         ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(Trim(DGV6.Rows(L).Cells(1).Value), "'", "") & "'," & p_id & ",'" & GlCode & "','" & IIf(Replace(Trim(DGV6.Rows(L).Cells(1).Value), "'", "") <> Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), "") & "')", CnnSQL)
                                     End If
                                 ElseIf Val(DGV6.Rows(L).Cells(0).Value) = Val(DGV6.Rows(K).Cells(0).Value) And f = 0 Then
-                                    ExecuteSQL("Update  Maacct2 Set Parent='" & Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", "") & "' Where Code='" & GlCode & "' and Name='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
+                                    ExecuteSQL("Update  Maacct2 Set Parent='" & IIf(Replace(Trim(DGV6.Rows(L).Cells(1).Value), "'", "") <> Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), Replace(Trim(DGV6.Rows(L).Cells(2).Value), "'", ""), "") & "' Where Code='" & GlCode & "' and Name='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(0).Value)), "'", "") & "'", CnnSQL)
                                     f = 1
                                 End If
                             Next

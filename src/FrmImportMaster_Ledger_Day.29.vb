@@ -49,20 +49,20 @@ Partial Public Class FrmImportMaster_Ledger_Day
             ' Finds one voucher whose OrgVno appears more than once for this company. Only that
             ' first returned row is compared further; other repeated OrgVno values are not
             ' examined here.
-            DtPrv1.OpenTable("Select Top 1 * from Trvchr where code='" & GlCode & "' and OrgVno<>'' and OrgVno in (Select OrgVno from Trvchr where code='" & GlCode & "' and OrgVno<>'' Group by OrgVno Having Count(OrgVno)>1) ", CnnSQL)
+            DtPrv1.OpenTable("Select Top 1 * from Trvchr_" & GlCode & " where code='" & GlCode & "' and OrgVno<>'' and OrgVno in (Select OrgVno from Trvchr_" & GlCode & " where code='" & GlCode & "' and OrgVno<>'' Group by OrgVno Having Count(OrgVno)>1) ", CnnSQL)
             If DtPrv1.Rows.Count > 0 Then
                 ' A repeated OrgVno counts as a duplicate only if Name, Date1 and Amount also
                 ' match. For example, two rows with OrgVno 101, the same name and date, and Amount
                 ' 500 are duplicates, while Amount 500 and 450 are not. Val turns non-numeric
                 ' amount text into 0.
-                DtPrv3.OpenTable("Select * from Trvchr where code='" & GlCode & "' and OrgVno='" & DtPrv1.Rows(0)("OrgVno").ToString.Replace("'", "''") & "' and Name='" & DtPrv1.Rows(0)("Name").ToString.Replace("'", "''") & "' and Date1='" & DtPrv1.Rows(0)("Date1") & "' and Amount=" & Val(DtPrv1.Rows(0)("Amount").ToString) & "", CnnSQL)
+                DtPrv3.OpenTable("Select * from Trvchr_" & GlCode & " where code='" & GlCode & "' and OrgVno='" & DtPrv1.Rows(0)("OrgVno").ToString.Replace("'", "''") & "' and Name='" & DtPrv1.Rows(0)("Name").ToString.Replace("'", "''") & "' and Date1='" & DtPrv1.Rows(0)("Date1") & "' and Amount=" & Val(DtPrv1.Rows(0)("Amount").ToString) & "", CnnSQL)
                 If DtPrv3.Rows.Count > 1 Then
                     MsgBox("Duplicate Data exist. Please Re-import the DayBook.", MsgBoxStyle.OkOnly, "Error")
 
                     ' Every voucher for the company is removed, not only the repeated ones, so the
                     ' whole day book must be imported again. The paths are then cleared and
                     ' nothing further runs.
-                    ExecuteSQL("Delete from Trvchr Where Code='" & GlCode & "'", CnnSQL)
+                    ExecuteSQL("Delete from Trvchr_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
                     Pb1.Visible = False
                     PB2.Visible = False
                     PB3.Visible = False
@@ -166,12 +166,14 @@ Partial Public Class FrmImportMaster_Ledger_Day
                         FUpdt = 1
                     End If
 
+                    ExecuteSQL("Delete from TallyData Where Code='" & GlCode & "'", CnnSQL)
+                    Delete_LicCode()
                     CmdCancel_Click(sender, e)
                 End If
 
             Else
-                ' This branch has no duplicate-voucher check, and on finishing it sets account
-                ' groups instead of building date-wise cash/bank data.
+                ' This branch has no duplicate-voucher check, and on finishing it also sets
+                ' account groups.
                 If FImpTy = "BUSYXLS" Then
                     If TxtMaster.Text <> "" Then
                         BUSYxlsImport_New()
@@ -214,6 +216,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                                 BusyXls_SetAccountsGroup()
                             End If
 
+                            Create_DateWiseCashBankAc_New()
                             FUpdt = 1
 
                             ' Accounts left without a parent become their own parent.

@@ -79,12 +79,14 @@ Public Class BusyImportTests
             {45047.0, "Pymt", "Y-2", "Office Rent", 800.0}, {Nothing, Nothing, Nothing, "Cash", Nothing, 800.0},
             {45089.0, "Sale", "S-2", "Ramesh Traders", 2500.0}, {Nothing, Nothing, Nothing, "Sales", Nothing, 2500.0},
             {45199.0, "Cntr", "C-1", "State Bank of India", 2000.0}, {Nothing, Nothing, Nothing, "Cash", Nothing, 2000.0},
-            {45382.0, "Jrnl", "J-1", "Office Rent", 300.0}, {Nothing, Nothing, Nothing, "Suresh & Co", Nothing, 300.0})
+            {45382.0, "Jrnl", "J-1", "Office Rent", 300.0}, {Nothing, Nothing, Nothing, "Suresh & Co", Nothing, 300.0},
+            {Nothing, Nothing, Nothing, "Being rent for March", 0.0})
         Try
             ' What the No answer runs (it ends with End): CmdOk_Click's BUSYXLS finishing steps.
             Member(Frm, "TxtPath").Text = IO.Path.Combine(IO.Path.GetTempPath(), "Busy6Groups.xls")
             CallPrivate(Frm, "Update_ClosingBalance")
             CallPrivate(Frm, "BusyXls_SetAccountsGroup")
+            CallPrivate(Frm, "Create_DateWiseCashBankAc_New")
             CallPrivate(Frm, "Delete_LicCode")
 
             Assert.Equal({"Bank Accounts|Bank Accounts", "Capital Account|Capital Account", "Cash-in-Hand|Cash-in-Hand", "Local Debtors|Sundry Debtors",
@@ -102,6 +104,10 @@ Public Class BusyImportTests
                          Texts("Select V_Mstr, V_Tran from VoucherTypeLink Where Code='T01'"))
             Assert.Contains("Total Accounts|8", Texts("Select Name, Total from AccSmry Where Code='T01'"))
             Assert.Contains("Cash-in-Hand|Cash", Texts("Select Name, Type from Maacct22 Where Code='T01'"))
+            ' The last voucher's remark line, a row a day for each cash and bank account, the import recorded as Busy's.
+            Assert.Equal({"Being rent for March", "Being rent for March"}, Texts("Select U_Desc2 from Trvchr_T01 Where Code='T01' and OrgVno='J-1'"))
+            Assert.Equal({"Cash|366", "State Bank of India|366"}, Texts("Select m.Name, count(*) from AccDateWiseDetail d, Maacct_T01 m Where d.Code='T01' and m.M_id=d.AcID Group by m.Name"))
+            Assert.Equal({"BUSY"}, Texts("Select M_Desc from U_Misc Where Code='T01' and T_Type='DATAIMP'"))
             Assert.Empty(Texts("Select Code from M_Misc Where T_Type='IMP_RND' and Code='T01'"))
         Finally
             Frm.Dispose()

@@ -45,6 +45,11 @@ Public Class FarVisionImportTests
     ''' to "import other parts", then runs the finishing steps of the No answer.</summary>
     Private Shared Sub Import(opt As String, master As String, ledger As String, dayBook As String, ParamArray answers() As String)
         Company.Prepare()
+        Press(opt, master, ledger, dayBook, answers)
+    End Sub
+
+    ''' <summary>As Import, on what the company holds already.</summary>
+    Private Shared Sub Press(opt As String, master As String, ledger As String, dayBook As String, ParamArray answers() As String)
         Dim Frm = Screen.Open("02")
         Try
             Member(Frm, opt).Checked = True
@@ -134,6 +139,10 @@ Public Class FarVisionImportTests
         Import("Opt1", Workbook("Master1.xls", Master.ToArray()), Workbook("Ledger1.xls", Ledger.ToArray()), DayBook())
         AssertMasters(False)
         AssertDayBook()
+        ' The same day book again, not cleared first: its vouchers are found twice and all are removed.
+        Press("Opt1", "", "", DayBook(), "No", "OK")
+        Assert.Contains("Duplicate Data exist. Please Re-import the DayBook.", Shown)
+        Assert.Equal(0, Company.Rows("Select * from Trvchr_T01").Rows.Count)
     End Sub
 
     <Fact>
@@ -154,17 +163,22 @@ Public Class FarVisionImportTests
     End Sub
 
     <Fact>
-    Public Sub Opt3SpacedBoldMasterAndIndentedLedgerMakeNestedGroups()
+    Public Sub Opt3SpacedBoldMasterAndIndentedLedgerMakeNestedGroupsWithTheDayBook()
         Dim Master As New List(Of Object()) From {New Object() {"Trial Balance"}, New Object() {"Account Head", "Debit", "Credit"}, New Object() {}}
         Master.AddRange(Tree().Select(Function(t) New Object() {If(t(0) < 2, "*", "") & New String(" "c, t(0) + 1) & t(1), t(2), t(3)}))
-        Master.Add({"Grand Total", 60000.0, 60000.0})
+        Master.AddRange({New Object() {"* Fixed Assets"}, New Object() {"  Furniture", 5000.0}})
+        Master.Add({"Grand Total", 65000.0, 60000.0})
         Dim Ledger As New List(Of Object()) From {New Object() {"Account Head", "Debit", "Credit"}}
         For Each A In Accounts
             Ledger.Add({A(1)})
             Ledger.Add({">" & A(2), Amt(A(3)), Amt(A(4))})
         Next
-        Import("Opt3", Workbook("Master3.xls", Master.ToArray()), Workbook("Ledger3.xls", Ledger.ToArray()), "")
+        Ledger.AddRange({New Object() {"Fixed Assets"}, New Object() {">Furniture", 5000.0}})
+        Import("Opt3", Workbook("Master3.xls", Master.ToArray()), Workbook("Ledger3.xls", Ledger.ToArray()), DayBook())
         AssertMasters(True)
+        AssertDayBook()
+        ' A top-level group that holds an account directly stays without a parent.
+        Assert.Equal("", Company.Rows("Select Parent from Maacct2 Where Code='T01' and Name='Fixed Assets'").Rows(0)(0) & "")
     End Sub
 
     <Fact>
