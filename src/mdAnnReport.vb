@@ -242,8 +242,8 @@ Partial Module mdAnnReport
                         Select Case UCase(.Item(i).Name)
                             Case "TITLE"
                                 ' Crystal formula text needs a string literal, hence the single
-                                ' quotes around each value.
-                                .Item(i).Text = "'" & GLTitle & "'"
+                                ' quotes around each value and the doubled quotes inside it.
+                                .Item(i).Text = "'" & Replace(GLTitle, "'", "''") & "'"
                             Case "HEAD"
                                 If AnnType = "ANN_IT" Then
                                     ' From assessment year 2017 the income-tax heading reads
@@ -330,24 +330,24 @@ Partial Module mdAnnReport
                 For i = 0 To .Count - 1
                     Select Case UCase(.Item(i).Name)
                         Case "TITLE"
-                            .Item(i).Text = "'" & GLTitle & "'"
+                            .Item(i).Text = "'" & Replace(GLTitle, "'", "''") & "'"
                         Case "ASSVAL"
                             .Item(i).Text = "'" & "Assessment Year : " & GLAss_Yr & "'"
                         Case "COMPANYNAME"
-                            .Item(i).Text = "'" & Trim(AppName.CompanyName) & "'"
+                            .Item(i).Text = "'" & Replace(Trim(AppName.CompanyName), "'", "''") & "'"
                         Case "SIGNNAME"
                             ' Cleared first, so the signature name stays blank unless cd3 is set
                             ' and the report is not ANN_FT.
                             .Item(i).Text = "''"
-                            If cd3 = True And AnnType <> "ANN_FT" Then .Item(i).Text = "'" & GetSignName() & "'"
+                            If cd3 = True And AnnType <> "ANN_FT" Then .Item(i).Text = "'" & Replace(GetSignName(), "'", "''") & "'"
                         Case "SIGNDESC"
                             ' When cd3 is off, SIGNDESC keeps the text saved in the report.
-                            If cd3 = True Then .Item(i).Text = "'" & GetASs_Settings("S_Ver") & "'"
+                            If cd3 = True Then .Item(i).Text = "'" & Replace(GetASs_Settings("S_Ver"), "'", "''") & "'"
                         Case "FONTFOOTER"
                             .Item(i).Text = "'" & FontF & "'"
                         Case "REMARKS"
                             ' Remarks come from the calling form's Tag.
-                            If AnnType <> "ANN_FT" Then .Item(i).Text = "'" & myForm.Tag & "'"
+                            If AnnType <> "ANN_FT" Then .Item(i).Text = "'" & Replace(myForm.Tag & "", "'", "''") & "'"
                     End Select
                 Next i
             End With
