@@ -219,8 +219,9 @@ Partial Module mdAnnReport
             SignPlace = ra.Value(0, "Ass_Place") & ""
             SignCAFirm = Trim(strArr(0))
             SignCAStatus = Trim(strArr(1))
-            ' FRegNo is set only here and never cleared, so a missing firm or registration number
-            ' keeps the value from an earlier call.
+            ' FRegNo is cleared first, so a missing firm leaves no registration number of an
+            ' earlier client.
+            FRegNo = ""
             If strArr.Length > 2 Then
                 FRegNo = Trim(strArr(2))
 
@@ -235,6 +236,7 @@ Partial Module mdAnnReport
             SignCAFirm = ""
             SignCABy = ""
             SignCAStatus = ""
+            FRegNo = ""
             MemNo = "000000"
         End If
         ra = Nothing
