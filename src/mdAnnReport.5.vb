@@ -112,13 +112,12 @@ Partial Module mdAnnReport
         S_Footer2_2 = Replace(S_Footer2_2, "Chartered Accountant", " Chartered Accountant")
 
         If ObjClsInfo.C_Sign2 <> "" Then
-            ' Ci is cut to 30 characters and padded to column 32 before the second signatory is
-            ' appended. For example, a 7-character Ci gets 25 spaces, so C_Sign2 starts at column
-            ' 33. Because Ci was already prefixed with "\par " and GLPrnSD, that prefix counts
-            ' toward the 30.
-            Ci = Mid(Ci, 1, 30)
+            ' The first signatory's name is cut to 30 characters and padded to column 32 before
+            ' the second signatory is appended, after the same "\par " and GLPrnSD prefix. For
+            ' example, a 7-character name gets 25 spaces, so C_Sign2 starts at column 33.
+            Ci = Mid(ObjClsInfo.C_Sign1, 1, 30)
 
-            Ci = Trim(Ci) & Space(32 - Len(Trim(Ci))) & ObjClsInfo.C_Sign2
+            Ci = "\par " & GLPrnSD & "\par \par " & " " & Trim(Ci) & Space(32 - Len(Trim(Ci))) & ObjClsInfo.C_Sign2
         End If
         If ObjClsInfo.C_Desg2 <> "" Then
             ' Designations are padded to 30 rather than 32. A 9-character CD gets 21 spaces before
