@@ -115,7 +115,7 @@ Partial Module mdAnnReport
         kStr = ""
         Counter = 0
         If Type = "2" Then
-            ChildTbl.OpenTable("SELECT a_id,a_key FROM U_Account WHERE a_pkey='" & SqlText(Trim(A_Pkey)) & "' and (CODE = '" & SqlText(Trim(GlCode)) & "') AND (A_Type = '" & SqlText(Trim(Atype)) & "') AND (A_Group = 0 or a_group =1)", CnnSQL)
+            ChildTbl.OpenTable("SELECT a_id,a_key,a_group FROM U_Account WHERE a_pkey='" & SqlText(Trim(A_Pkey)) & "' and (CODE = '" & SqlText(Trim(GlCode)) & "') AND (A_Type = '" & SqlText(Trim(Atype)) & "') AND (A_Group = 0 or a_group =1)", CnnSQL)
         Else
             ChildTbl.OpenTable("SELECT a_id,a_key FROM U_Account WHERE a_pkey='" & SqlText(Trim(A_Pkey)) & "' and (CODE = '" & SqlText(Trim(GlCode)) & "') AND (A_Type = '" & SqlText(Trim(Atype)) & "') AND ((A_Group = 0 or a_group=1) and A_Repair=0)", CnnSQL)
         End If
@@ -123,15 +123,18 @@ Partial Module mdAnnReport
         If ChildTbl.Rows.Count > 0 Then
             Counter = 0
             For n = 0 To ChildTbl.Rows.Count - 1
-                ' Keys step past taken slots, but A_Order still follows the row position n.
+                ' Keys count on from the last one given and step past slots held by groups, but
+                ' A_Order still follows the row position n. A subgroup takes its own children
+                ' along to its new key.
                 If A_NewPkey <> "" Then
-                    Counter = n
-                    kStr = A_NewPkey & "." & n
+                    kStr = A_NewPkey & "." & Val(Counter)
                     Do While CheckKey(kStr, Atype)
                         Counter = Counter + 1
                         kStr = A_NewPkey & "." & Val(Counter)
                     Loop
-                    ExecuteSQL("UPDATE U_Account set a_repair=1,a_pkey='" & SqlText(A_NewPkey) & "',A_key='" & SqlText(Trim(kStr)) & "',A_Order=" & Val(n + 1) & " where A_id=" & Val(ChildTbl.Value(n, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=0")
+                    ExecuteSQL("UPDATE U_Account set a_repair=1,a_pkey='" & SqlText(A_NewPkey) & "',A_key='" & SqlText(Trim(kStr)) & "',A_Order=" & Val(n + 1) & " where A_id=" & Val(ChildTbl.Value(n, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=" & Val(ChildTbl.Value(n, "a_group") & ""))
+                    If Val(ChildTbl.Value(n, "a_group") & "") = 1 Then Repair_Child("2", Trim(ChildTbl.Value(n, "a_key") & ""), Atype, 0, kStr)
+                    Counter = Counter + 1
                 Else
                     ' Without a new parent the key stays under A_Pkey and counts up from GrCount
                     ' with no collision check. The default is 0.
