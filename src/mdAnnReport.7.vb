@@ -102,25 +102,30 @@ Partial Module mdAnnReport
                                         MyTrans = CnnSQL.BeginTransaction
                                         SqlCom.Connection = CnnSQL
                                         SqlCom.Transaction = MyTrans
-                                        strsql = "Delete from U_Account where A_ID=? and A_Type=? and code=? and T_Type='ACCOUNT'"
-                                        SqlCom.CommandText = strsql
-                                        SqlCom.Parameters.Clear()
-                                        SqlCom.Parameters.AddWithValue("@A_ID", MR1.Value(0, "A_ID"))
-                                        SqlCom.Parameters.AddWithValue("@A_Type", MR1.Value(0, "A_Type"))
-                                        SqlCom.Parameters.AddWithValue("@Code", GLCode)
-                                        SqlCom.ExecuteNonQuery()
-                                        strsql = "Update U_Account set A_Id=?,A_Order=?,A_TempCode=? where A_Id=? and A_Name=? and A_Type=? and code=? and T_Type='ACCOUNT'"
-                                        SqlCom.CommandText = strsql
-                                        SqlCom.Parameters.Clear()
-                                        SqlCom.Parameters.AddWithValue("@NewId", Val(MR1.Value(0, "A_ID")))
-                                        SqlCom.Parameters.AddWithValue("@A_Order", Val(MR1.Value(0, "A_order")))
-                                        SqlCom.Parameters.AddWithValue("@A_TempCode", Trim(MR1.Value(0, "A_TempCode")))
-                                        SqlCom.Parameters.AddWithValue("@OldId", Val(MR2.Value(0, "A_ID")))
-                                        SqlCom.Parameters.AddWithValue("@A_Name", Trim(MR2.Value(0, "A_Name")))
-                                        SqlCom.Parameters.AddWithValue("@A_Type", Trim(MR2.Value(0, "A_Type")))
-                                        SqlCom.Parameters.AddWithValue("@Code", GLCode)
-                                        SqlCom.ExecuteNonQuery()
-                                        MyTrans.Commit()
+                                        Try
+                                            strsql = "Delete from U_Account where A_ID=? and A_Type=? and code=? and T_Type='ACCOUNT'"
+                                            SqlCom.CommandText = strsql
+                                            SqlCom.Parameters.Clear()
+                                            SqlCom.Parameters.AddWithValue("@A_ID", MR1.Value(0, "A_ID"))
+                                            SqlCom.Parameters.AddWithValue("@A_Type", MR1.Value(0, "A_Type"))
+                                            SqlCom.Parameters.AddWithValue("@Code", GLCode)
+                                            SqlCom.ExecuteNonQuery()
+                                            strsql = "Update U_Account set A_Id=?,A_Order=?,A_TempCode=? where A_Id=? and A_Name=? and A_Type=? and code=? and T_Type='ACCOUNT'"
+                                            SqlCom.CommandText = strsql
+                                            SqlCom.Parameters.Clear()
+                                            SqlCom.Parameters.AddWithValue("@NewId", Val(MR1.Value(0, "A_ID")))
+                                            SqlCom.Parameters.AddWithValue("@A_Order", Val(MR1.Value(0, "A_order")))
+                                            SqlCom.Parameters.AddWithValue("@A_TempCode", Trim(MR1.Value(0, "A_TempCode")))
+                                            SqlCom.Parameters.AddWithValue("@OldId", Val(MR2.Value(0, "A_ID")))
+                                            SqlCom.Parameters.AddWithValue("@A_Name", Trim(MR2.Value(0, "A_Name")))
+                                            SqlCom.Parameters.AddWithValue("@A_Type", Trim(MR2.Value(0, "A_Type")))
+                                            SqlCom.Parameters.AddWithValue("@Code", GLCode)
+                                            SqlCom.ExecuteNonQuery()
+                                            MyTrans.Commit()
+                                        Catch ex As Exception
+                                            MyTrans.Rollback()
+                                            Throw
+                                        End Try
                                     End If
                                 Next
                             End If
@@ -167,38 +172,48 @@ Partial Module mdAnnReport
                                         MyTrans = CnnSQL.BeginTransaction
                                         SqlCom.Connection = CnnSQL
                                         SqlCom.Transaction = MyTrans
-                                        strsql = "Delete from U_Account where A_ID=? and A_Type=?  and code=? and T_Type='ACCOUNT'"
-                                        SqlCom.CommandText = strsql
-                                        SqlCom.Parameters.Clear()
-                                        SqlCom.Parameters.AddWithValue("@A_ID", MR1.Value(0, "A_ID"))
-                                        SqlCom.Parameters.AddWithValue("@A_Type", s)
-                                        SqlCom.Parameters.AddWithValue("@Code", GlCode)
-                                        SqlCom.ExecuteNonQuery()
-                                        SqlCom.ExecuteNonQuery()
-                                        MyTrans.Commit()
+                                        Try
+                                            strsql = "Delete from U_Account where A_ID=? and A_Type=?  and code=? and T_Type='ACCOUNT'"
+                                            SqlCom.CommandText = strsql
+                                            SqlCom.Parameters.Clear()
+                                            SqlCom.Parameters.AddWithValue("@A_ID", MR1.Value(0, "A_ID"))
+                                            SqlCom.Parameters.AddWithValue("@A_Type", s)
+                                            SqlCom.Parameters.AddWithValue("@Code", GlCode)
+                                            SqlCom.ExecuteNonQuery()
+                                            SqlCom.ExecuteNonQuery()
+                                            MyTrans.Commit()
+                                        Catch ex As Exception
+                                            MyTrans.Rollback()
+                                            Throw
+                                        End Try
                                     Else
                                         MyTrans = CnnSQL.BeginTransaction
                                         SqlCom.Connection = CnnSQL
                                         SqlCom.Transaction = MyTrans
-                                        strsql = "Delete from U_Account where A_ID=? and A_Type=? and code=? and T_Type='ACCOUNT'"
-                                        SqlCom.CommandText = strsql
-                                        SqlCom.Parameters.Clear()
-                                        SqlCom.Parameters.AddWithValue("@A_ID", M4.Value(0, "A_ID"))
-                                        SqlCom.Parameters.AddWithValue("@A_Type", s)
-                                        SqlCom.Parameters.AddWithValue("@Code", GlCode)
-                                        SqlCom.ExecuteNonQuery()
-                                        strsql = "Update U_Account set A_Id=?,A_Order=?,A_TempCode=? where A_Id=? and A_Name=? and A_Type=? and code=? and T_Type='ACCOUNT'"
-                                        SqlCom.CommandText = strsql
-                                        SqlCom.Parameters.Clear()
-                                        SqlCom.Parameters.AddWithValue("@NewId", Val(M4.Value(0, "A_ID")))
-                                        SqlCom.Parameters.AddWithValue("@A_Order", Val(M4.Value(0, "A_order")))
-                                        SqlCom.Parameters.AddWithValue("@A_TempCode", Trim(M4.Value(0, "A_TempCode")))
-                                        SqlCom.Parameters.AddWithValue("@OldId", Val(MR1.Value(0, "A_ID")))
-                                        SqlCom.Parameters.AddWithValue("@A_Name", Trim(MR1.Value(0, "A_Name")))
-                                        SqlCom.Parameters.AddWithValue("@A_Type", s)
-                                        SqlCom.Parameters.AddWithValue("@Code", GlCode)
-                                        SqlCom.ExecuteNonQuery()
-                                        MyTrans.Commit()
+                                        Try
+                                            strsql = "Delete from U_Account where A_ID=? and A_Type=? and code=? and T_Type='ACCOUNT'"
+                                            SqlCom.CommandText = strsql
+                                            SqlCom.Parameters.Clear()
+                                            SqlCom.Parameters.AddWithValue("@A_ID", M4.Value(0, "A_ID"))
+                                            SqlCom.Parameters.AddWithValue("@A_Type", s)
+                                            SqlCom.Parameters.AddWithValue("@Code", GlCode)
+                                            SqlCom.ExecuteNonQuery()
+                                            strsql = "Update U_Account set A_Id=?,A_Order=?,A_TempCode=? where A_Id=? and A_Name=? and A_Type=? and code=? and T_Type='ACCOUNT'"
+                                            SqlCom.CommandText = strsql
+                                            SqlCom.Parameters.Clear()
+                                            SqlCom.Parameters.AddWithValue("@NewId", Val(M4.Value(0, "A_ID")))
+                                            SqlCom.Parameters.AddWithValue("@A_Order", Val(M4.Value(0, "A_order")))
+                                            SqlCom.Parameters.AddWithValue("@A_TempCode", Trim(M4.Value(0, "A_TempCode")))
+                                            SqlCom.Parameters.AddWithValue("@OldId", Val(MR1.Value(0, "A_ID")))
+                                            SqlCom.Parameters.AddWithValue("@A_Name", Trim(MR1.Value(0, "A_Name")))
+                                            SqlCom.Parameters.AddWithValue("@A_Type", s)
+                                            SqlCom.Parameters.AddWithValue("@Code", GlCode)
+                                            SqlCom.ExecuteNonQuery()
+                                            MyTrans.Commit()
+                                        Catch ex As Exception
+                                            MyTrans.Rollback()
+                                            Throw
+                                        End Try
                                     End If
                                 Else
                                 End If

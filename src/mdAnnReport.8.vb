@@ -49,18 +49,25 @@ Partial Module mdAnnReport
                                 cmdSave.Connection = CnnSQL
                                 cmdSave.Transaction = cnnTrans
 
-                                ' The delete must run before the update, or the surviving row
-                                ' would share A_Id with the row being removed. Both statements run
-                                ' in one transaction.
-                                UpdStr = "Delete from U_Account where A_ID=" & rsDupTemp.Value(0, "A_ID") & " and A_Type='" & tpAccStr & "' and A_Name='" & Replace(rsDupTemp.Value(0, "A_Name") & "", "'", "''") & "'  and code='" & Replace(GlCode, "'", "''") & "' and A_Group='" & Replace(rsDupTemp.Value(0, "A_Group") & "", "'", "''") & "' and T_Type='ACCOUNT' "
-                                cmdSave.CommandText = UpdStr
-                                cmdSave.ExecuteNonQuery()
-                                ' Only the first candidate row is renumbered. Its new values come
-                                ' from rsDupTemp, which was read before the delete.
-                                UpdStr = "Update U_Account set A_Id=" & Val(rsDupTemp.Value(0, "A_ID")) & ",A_Order=" & Val(rsDupTemp.Value(0, "A_order")) & ",A_TempCode='" & Replace(Trim(rsDupTemp.Value(0, "A_TempCode")), "'", "''") & "' where A_Id=" & Val(rstemp.Value(0, "A_ID")) & " and A_Name='" & Replace(Trim(rstemp.Value(0, "A_Name")), "'", "''") & "' and A_Type='" & tpAccStr & "' and A_Group='" & Replace(rstemp.Value(0, "A_Group") & "", "'", "''") & "' and code='" & Replace(GlCode, "'", "''") & "' and T_Type='ACCOUNT'"
-                                cmdSave.CommandText = UpdStr
-                                cmdSave.ExecuteNonQuery()
-                                cnnTrans.Commit()
+                                Try
+                                    ' The delete must run before the update, or the surviving row
+                                    ' would share A_Id with the row being removed. Both statements run
+                                    ' in one transaction.
+                                    UpdStr = "Delete from U_Account where A_ID=" & rsDupTemp.Value(0, "A_ID") & " and A_Type='" & tpAccStr & "' and A_Name='" & Replace(rsDupTemp.Value(0, "A_Name") & "", "'", "''") & "'  and code='" & Replace(GlCode, "'", "''") & "' and A_Group='" & Replace(rsDupTemp.Value(0, "A_Group") & "", "'", "''") & "' and T_Type='ACCOUNT' "
+                                    cmdSave.CommandText = UpdStr
+                                    cmdSave.ExecuteNonQuery()
+                                    ' Only the first candidate row is renumbered. Its new values come
+                                    ' from rsDupTemp, which was read before the delete.
+                                    UpdStr = "Update U_Account set A_Id=" & Val(rsDupTemp.Value(0, "A_ID")) & ",A_Order=" & Val(rsDupTemp.Value(0, "A_order")) & ",A_TempCode='" & Replace(Trim(rsDupTemp.Value(0, "A_TempCode")), "'", "''") & "' where A_Id=" & Val(rstemp.Value(0, "A_ID")) & " and A_Name='" & Replace(Trim(rstemp.Value(0, "A_Name")), "'", "''") & "' and A_Type='" & tpAccStr & "' and A_Group='" & Replace(rstemp.Value(0, "A_Group") & "", "'", "''") & "' and code='" & Replace(GlCode, "'", "''") & "' and T_Type='ACCOUNT'"
+                                    cmdSave.CommandText = UpdStr
+                                    cmdSave.ExecuteNonQuery()
+                                    cnnTrans.Commit()
+                                Catch ex As Exception
+                                    ' A failed statement undoes the delete too and leaves the
+                                    ' connection without an open transaction.
+                                    cnnTrans.Rollback()
+                                    Throw
+                                End Try
                             End If
                         End If
                     End If
