@@ -190,11 +190,11 @@ Module mdPL
         If tmpTable1.Rows.Count > 0 Then
             ExecuteSQL("DELETE from U_Stock where code='" & GlCode & "' and S_Type='AcStock'")
             ExecuteSQL("DELETE from U_StockDetail where code='" & GlCode & "' and S_Type='AcStock'")
-            Op_Balance1 = 0
-            CI_Balance1 = 0
-            Op_Balance2 = 0
-            CI_Balance2 = 0
             For I As Integer = 0 To tmpTable1.Rows.Count - 1
+                Op_Balance1 = 0
+                CI_Balance1 = 0
+                Op_Balance2 = 0
+                CI_Balance2 = 0
                 AddAccount_Stock(NewCode, OldCode, Trim(tmpTable1.Value(I, "name") & ""), "I", 3, "AcStock", SID, Trim(tmpTable1.Value(I, "letter") & "") & "\" & Trim(tmpTable1.Value(I, "name")))
                 tmptable2.OpenTable("SELECT * from epf where code = '" & OldCode & "' and type='INC2' and Text1='" & SqlText(Trim(tmpTable1.Value(I, "Text1"))) & "'", CnnSQL)
                 If tmptable2.Rows.Count > 0 Then
@@ -230,13 +230,13 @@ Module mdPL
         If tmpTable1.Rows.Count > 0 Then
             ExecuteSQL("DELETE from U_Stock where code='" & GlCode & "' and S_Type='Material'")
             ExecuteSQL("DELETE from U_StockDetail where code='" & GlCode & "' and S_Type='Material'")
-            Op_Balance1 = 0
-            CI_Balance1 = 0
-            Op_Balance2 = 0
-            CI_Balance2 = 0
-            Pr_Balance1 = 0
-            Pr_Balance2 = 0
             For I As Integer = 0 To tmpTable1.Rows.Count - 1
+                Op_Balance1 = 0
+                CI_Balance1 = 0
+                Op_Balance2 = 0
+                CI_Balance2 = 0
+                Pr_Balance1 = 0
+                Pr_Balance2 = 0
                 AddAccount_Stock(NewCode, OldCode, Trim(tmpTable1.Value(I, "name") & ""), "E", 2, "Material", SID, Trim(tmpTable1.Value(I, "letter") & "") & "\" & Trim(tmpTable1.Value(I, "name")))
                 tmptable2.OpenTable("SELECT * from epf where code = '" & OldCode & "' and type='RAW2' and Text1='" & SqlText(Trim(tmpTable1.Value(I, "Text1"))) & "'", CnnSQL)
                 If tmptable2.Rows.Count > 0 Then
@@ -280,13 +280,17 @@ Module mdPL
         If tmpTable1.Rows.Count > 0 Then
             ExecuteSQL("DELETE from U_Stock where code='" & GlCode & "' and S_Type='Trading'")
             ExecuteSQL("DELETE from U_StockDetail where code='" & GlCode & "' and S_Type='Trading'")
-            Op_Balance1 = 0
-            CI_Balance1 = 0
-            Op_Balance2 = 0
-            CI_Balance2 = 0
-            Pu_Balance1 = 0
-            Pu_Balance2 = 0
             For I As Integer = 0 To tmpTable1.Rows.Count - 1
+                Op_Balance1 = 0
+                CI_Balance1 = 0
+                Op_Balance2 = 0
+                CI_Balance2 = 0
+                Pu_Balance1 = 0
+                Pu_Balance2 = 0
+                Sa_Balance1 = 0
+                Sa_Balance2 = 0
+                Pe_Balance1 = 0
+                Pe_Balance2 = 0
                 AddAccount_Stock(NewCode, OldCode, Trim(tmpTable1.Value(I, "name") & ""), "E", 2, "Trading", SID, Trim(tmpTable1.Value(I, "letter") & "") & "\" & Trim(tmpTable1.Value(I, "name")))
                 tmptable2.OpenTable("SELECT * from epf where code = '" & OldCode & "' and type='TRADE2' and Text2='O' and Text1='" & SqlText(Trim(tmpTable1.Value(I, "Text1"))) & "'", CnnSQL)
                 If tmptable2.Rows.Count > 0 Then
@@ -389,7 +393,7 @@ Module mdPL
                             GC_Count = GetChildCount(NewCode, tmpTable4.Value(0, "A_ID") & "", tmpTable4.Value(0, "A_Type") & "")
                             a_key = tmpTable4.Value(0, "a_key") + "." & Val(GC_Count)
                             a_order = (Val(GC_Count) + 1)
-                            AddGrp(NewCode, OldCode, a_key, tmpTable4.Value(0, "a_key"), a_order, Trim(tmpTable1.Value(I, "G_name") & ""), Trim(tmpTable1.Value(I, "G_Key") & ""), Trim(tmpTable1.Value(I, "G_type") & ""), False, tmpTable1.Value(I, "DebtFlag") & "", Val(tmpTable1.Value(I, "amount") & ""), Val(tmpTable1.Value(I, "preamount") & ""), 1, Trim(tmpTable1.Value(I, "g_relative") & ""), 0.0, "", 1S, "")
+                            AddGrp(NewCode, OldCode, a_key, tmpTable4.Value(0, "a_key"), a_order, Trim(tmpTable2.Value(J, "G_name") & ""), Trim(tmpTable2.Value(J, "G_Key") & ""), Trim(tmpTable2.Value(J, "G_type") & ""), False, tmpTable2.Value(J, "DebtFlag") & "", Val(tmpTable2.Value(J, "amount") & ""), Val(tmpTable2.Value(J, "preamount") & ""), 1, Trim(tmpTable2.Value(J, "a_relative") & ""), 0.0, "", 1S, "")
                         Next
                         ExecuteSQL("UPDATE U_Account Set A_Format=1,a_exp=0 where code='" & NewCode & "' and A_OldKey='" & SqlText(Trim(tmpTable1.Value(I, "G_key"))) & "'", CnnSQL)
                     End If
@@ -657,9 +661,6 @@ Module mdPL
     Private Sub AddAccount(ByVal Newcode As String, ByVal oldCode As String, ByVal A_Key As String, ByVal A_pkey As String, ByVal A_order As Integer, ByVal GName As String, ByVal GKey As String, ByVal GType As String, ByVal DebtFlag As Boolean, ByVal A_Bal As Double, ByVal A_pBal As Double, ByVal prevDebtFlag As Boolean, ByVal AGroup As Short, ByVal GRelative As String, Optional ByVal Formatflg As Short = 0, Optional ByVal Mergeflg As Short = 0, Optional ByVal less As Double = 0, Optional ByVal preless As Double = 0, Optional ByVal more As Double = 0, Optional ByVal premore As Double = 0, Optional ByVal A_Desc As String = "")
         Dim PrntID As Double
         Dim PrntType As String
-        If GName = "Shares-SAIL" Or GName = "Shares-Infosys Tech. Ltd." Or GName = "Mohan Lal" Or GName = "Telephone" Then
-            MsgBox(GName)
-        End If
         Dim FSave As New clsSave
         FSave.TableName = "U_Account"
         FSave.AddNew()
