@@ -55,6 +55,7 @@ ReadNextLine:
 
             Recno = Recno + 1
             If Recno = 1 Or OleLnRdData(0) = "Account Name" Then GoTo ReadNextLine
+            If OleLnRdData(0) = "" Then Continue Do
 
             rsTemp.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & OleLnRdData(2) & "'", CnnSQL)
             If rsTemp.Rows.Count = 0 Then
@@ -67,6 +68,7 @@ ReadNextLine:
             End If
         Loop
         kk = 0
+        Recno = 0
         FileData = ""
         File_Name_ = My.Computer.FileSystem.OpenTextFileReader(FN)
         Do While Not File_Name_.EndOfStream

@@ -121,6 +121,7 @@ LL1:
 
                 InsM = InsM & "(" & mainTot & ",'" & GlCode & "','" & Replace(Replace((NodeName), "'", ""), "|", "\") & "'," & PcentT & ",1,'" & DateString & "'," & Val(ord) & ",'" & Replace(partG, "'", "") & "','" & Vtype & "','" & RefNo & "'," & RefDT & ",'" & CLL & "','" & EnteredBy & "','" & Series & "','" & OrgVno & "'),"
 
+                mainTot += 1
                 ContLLL += 1
                 If ContLLL >= 1000 Then
                     InsM = Mid(InsM, 1, Len(InsM) - 1)
