@@ -76,7 +76,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 blk9 = osheet.cells(i, 6).value
                 blk10 = osheet.cells(i, 9).value
                 blk1 = osheet.cells(i, 10).value
-                [Type] = osheet.cells(i, 11).value
                 Parti = osheet.cells(i, 11).value
                 blk15 = osheet.cells(i, 7).value
 
@@ -133,6 +132,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     "  SET AccountID = ( SELECT M_id FROM maacct WHERE code='" & GlCode & "' and (maacct.name = Trvchr.Name) and code='" & GlCode & "' ) WHERE code='" & _
                     GlCode & "' ", CnnSQL)
 
+        oExcel.Application.Workbooks.Close()
+        oExcel.Quit()
         Pb1.Value = Pb1.Maximum
         Pb1.Refresh()
         System.Windows.Forms.Application.DoEvents()

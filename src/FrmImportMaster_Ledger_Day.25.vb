@@ -107,7 +107,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If sTyp = "" Then
                     sTyp = ObjsHT.Cells(i, 11).value
                 Else
-                    If sTyp = ObjsHT.Cells(i, 11).value.ToString Then
+                    If sTyp = ObjsHT.Cells(i, 11).value & "" Then
                         vdate = ""
                     Else
                         sTyp = ObjsHT.Cells(i, 11).value
@@ -147,6 +147,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         End If
 
+        ObjXL.Application.Workbooks.Close()
+        ObjXL.Quit()
         Pb1.Value = Pb1.Maximum
         Pb1.Refresh()
         Application.DoEvents()
