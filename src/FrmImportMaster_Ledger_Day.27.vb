@@ -27,6 +27,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim i, Sno As Integer
         Dim mSub As Double
 
+        xlApp = CreateObject("Excel.Application")
+        xlApp.Workbooks.Open(Me.TxtMaster.Text)
+        xlBook = xlApp.ActiveWorkbook
+        xlSheet = xlBook.ActiveSheet
+        xlSheet = xlBook.Worksheets.Item(1)
 
         MSql = "Delete from Maacct_" & ModMain.GlCode & " Where Code='" & ModMain.GlCode & "'"
         ExecuteSQL(MSql, ModMain.CnnSQL)
@@ -48,12 +53,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteSQL("Delete from U_Misc Where Code='" & ModMain.GlCode & "'", ModMain.CnnSQL)
         ExecuteSQL("Delete from U_GSTR2 Where Code='" & ModMain.GlCode & "'", ModMain.CnnSQL)
         ExecuteSQL("Delete from ProcessRSF Where Code='" & ModMain.GlCode & "'", ModMain.CnnSQL)
-
-        xlApp = CreateObject("Excel.Application")
-        xlApp.Workbooks.Open(Me.TxtMaster.Text)
-        xlBook = xlApp.ActiveWorkbook
-        xlSheet = xlBook.ActiveSheet
-        xlSheet = xlBook.Worksheets.Item(1)
 
 
         PB2.Maximum = xlSheet.UsedRange.Rows.Count

@@ -86,8 +86,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Dim words() As String = line.Trim().Split(" ")
 
                     ' A line of one or two words is taken as wrapped remarks and appended to the
-                    ' last row written. It does not advance the row counter.
-                    If words.Length <= 2 Then
+                    ' last row written, unless its second word is an amount with decimals
+                    ' ("Cash 200.00" is a leg). It does not advance the row counter.
+                    If words.Length <= 2 And Not (words.Length = 2 AndAlso IsNumeric(words(1)) AndAlso InStr(words(1), ".") > 0) Then
 
                         xlApp.Cells(iExcelRowBk - 1, 8) = xlApp.Cells(iExcelRowBk - 1, 8).value & " " & line.Trim()
 
@@ -97,12 +98,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
                         ' many words it has.
                         xlApp.Cells(iExcelRowBk - 1, 8) = xlApp.Cells(iExcelRowBk - 1, 8).value & " " & line.Trim()
 
-                    ElseIf words.Length > 2 Then
+                    ElseIf words.Length > 1 Then
 
                         ' IsDate follows the current culture. The second test accepts any
                         ' ten-character word containing "/" as the date, so a voucher line is only
                         ' recognised when the date is the third word.
-                        If IsDate(words(2)) = True Or (InStr(words(2), "/") > 0 And Len(words(2)) = 10) Then
+                        If words.Length > 2 AndAlso (IsDate(words(2)) = True Or (InStr(words(2), "/") > 0 And Len(words(2)) = 10)) Then
 
 
                             ' Both totals are rounded to whole units before comparing, so 100.4
@@ -129,7 +130,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                             ' ''Loop through the words and build the textBeforeDebitAmount variable
                             For j = 3 To words.Length - 1
 
-                                If IsNumeric(words(j)) = False Then
+                                ' An amount has decimals, so a number in the account name
+                                ' ("SBI 50200") stays part of the name.
+                                If IsNumeric(words(j)) = False Or InStr(words(j), ".") = 0 Then
 
                                     textBeforeDebitAmount = textBeforeDebitAmount & words(j) & " "
 
@@ -137,13 +140,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
                                     Dim input As String = textBeforeDebitAmount
 
                                     ''pattern matches the numeric part of the input string using a regular expression pattern
-                                    Dim pattern As String = "^(.*?)(\d[\d,]*\.?\d*)(.*)$"
+                                    Dim pattern As String = "^(.*?)(\d[\d,]*\.\d+)(.*)$"
 
-                                    ' Group 1 is the shortest text before the first digit, group 2
-                                    ' is the digit run with commas and an optional decimal, and
-                                    ' group 3 is the rest. "Sales 1,250.00Cash " gives "Sales",
-                                    ' "1,250.00" and "Cash". Any digit inside an account name also
-                                    ' triggers a match here.
+                                    ' Group 1 is the shortest text before the first amount, group 2
+                                    ' is the digit run with commas and its decimals, and group 3 is
+                                    ' the rest. "Sales 1,250.00Cash " gives "Sales", "1,250.00" and
+                                    ' "Cash". Digits without decimals inside an account name
+                                    ' ("HDFC-50100") do not match.
                                     Dim match As Match = System.Text.RegularExpressions.Regex.Match(input, pattern)
 
                                     ' ''Check if a match is found
@@ -276,7 +279,7 @@ Nextline4:
                         Else
 
 
-                            ' A line with more than two words, some digit and no date in the third
+                            ' A line with two or more words, some digit and no date in the third
                             ' word is a further leg of the current voucher. It gets its own row,
                             ' and its amounts are added to the running totals instead of replacing
                             ' them.
@@ -356,7 +359,7 @@ Nextline2:
 
                                                 xlApp.Cells(iExcelRowBk, 6) = crCreditAccount
                                                 xlApp.Cells(iExcelRowBk, 7) = Replace(creditAmt, ",", "")
-
+                                                CrAmt += Val(Replace(creditAmt, ",", ""))
                                                 xlApp.Cells(iExcelRowBk, 8) = crlastAcmt
                                                 n2 = 1
                                                 textBeforeDebitAmount = ""
@@ -379,6 +382,7 @@ Nextline2:
                                             Next
 
                                             xlApp.Cells(iExcelRowBk, 8) = textBeforeDebitAmount
+                                            textBeforeDebitAmount = ""
                                             GoTo Nextline
 
                                         End If
@@ -444,7 +448,7 @@ Nextline1:
         Next
         ' With alerts off, SaveAs replaces an existing file of the same name without asking.
         xlApp.DisplayAlerts = False
-        xlBookBk.Saveas(Application.StartupPath + "\TempSaralDayBook.xls")
+        xlBookBk.Saveas(Application.StartupPath + "\TempSaralDayBook.xls", 56)
         xlApp.Quit()
 
     End Sub
