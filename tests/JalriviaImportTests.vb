@@ -42,32 +42,75 @@ Public Class JalriviaImportTests
         Dim frm = Import("Opt4", IO.Path.Combine(Dir, "Ledger.csv"), IO.Path.Combine(Dir, "DayBook.csv"), "Yes", "Yes")
         Dim Row = Company.Rows("Select * from Trvchr_T01 Where Name='Sales Account'").Rows(0)
         Assert.Equal({#4/5/2023#, -3000.0, "Cash sale", "Sales"}, {Row("Date1"), Row("Amount"), Row("U_Desc2"), Row("V_Type")})
+        Assert.Equal(7, Company.Rows("Select Distinct M_id from Trvchr_T01").Rows.Count)
         Finish(frm)
     End Sub
 
     <Fact>
+    Public Sub CsvAccountListSkipsItsTitleAndBlankLines()
+        Dim Lines = {"Ledger of Test Company", "Account Name|Opening|Group Name||GSTIN|PAN"}.Concat(Accounts.Select(Function(a) String.Join("|", a))).Concat({"", ""})
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "TitledLedger.csv"), String.Join(vbCrLf, Lines))
+        Import("Opt4", IO.Path.Combine(Dir, "TitledLedger.csv"), "", "Yes").Dispose()
+        Assert.Equal({"Cash|5000", "HDFC Bank|-2000", "Ram Traders|1500", "Sales Account|0", "Rent|0"},
+                     Company.Rows("Select * from Maacct_T01 order by M_id").Rows.Cast(Of DataRow).Select(Function(r) r("Name") & "|" & Val(r("Amount"))))
+    End Sub
+
+    <Fact>
     Public Sub SaralFilesImportAccountsAndPdfDayBook()
-        Dim Saral = Accounts.Select(Function(a) New Object() {a(0), "", "", Format(Math.Abs(CInt(a(1))), "#,##0.00") & If(CInt(a(1)) < 0, " (Cr)", " (Dr)"), "", "", a(2), "", a(4), a(5)})
-        Dim Master = Xls(IO.Path.Combine(Dir, "Saral.xls"), {New Object() {"Account Name", "", "", "Balance", "", "", "Group", "", "GSTIN", "PAN"}}.Concat(Saral).ToArray())
-        Dim Head = {"Day Book from 01/04/2023 to 31/03/2024", "Test Company", "Book Vou.No. Date Debit A/c. Credit A/c. Amount Remarks"}
-        Dim Pdf = IO.Path.Combine(Dir, "DayBook.pdf")
-        Dim Doc As New iTextSharp.text.Document()
-        Using Out = IO.File.Create(Pdf)
-            iTextSharp.text.pdf.PdfWriter.GetInstance(Doc, Out)
-            Doc.Open()
-            For Each Line In Head.Concat({"CASH 1 05/04/2023 Cash 3,000.00 Sales Account 3,000.00 Cash sale", "BANK 2 20/04/2023 HDFC Bank 1,000.00 Ram Traders 1,000.00 From Ram"})
-                Doc.Add(New iTextSharp.text.Paragraph(Line))
-            Next
-            Doc.NewPage()
-            For Each Line In Head.Concat({"JRNL 3 31/03/2024 Rent 700.00 Cash 500.00 Rent April", "HDFC Bank 200.00"})
-                Doc.Add(New iTextSharp.text.Paragraph(Line))
-            Next
-            Doc.Close()
-        End Using
-        Dim frm = Import("Opt6", Master, Pdf, "Yes")
+        Dim Pdf = SaralPdf({"CASH 1 05/04/2023 Cash 3,000.00 Sales Account 3,000.00 Cash sale", "BANK 2 20/04/2023 HDFC Bank 1,000.00 Ram Traders 1,000.00 From Ram"},
+                           {"JRNL 3 31/03/2024 Rent 700.00 Cash 500.00 Rent April", "HDFC Bank 200.00"})
+        Dim frm = Import("Opt6", SaralMaster(), Pdf, "Yes")
         Dim Row = Company.Rows("Select * from Trvchr_T01 Where Name='HDFC Bank' and Amount=1000").Rows(0)
         Assert.Equal({#4/20/2023#, "From Ram", "BANK", "2"}, {Row("Date1"), Trim(Row("U_Desc2")), Row("V_Type"), Row("OrgVno")})
         Finish(frm)
+    End Sub
+
+    <Fact>
+    Public Sub SaralDayBookKeepsEveryLegOfItsVouchers()
+        ' A leg whose remarks hold a number, a leg whose credit amount is joined to its account, a
+        ' leg of a one-word account, and debit accounts whose names hold digits.
+        Dim Pdf = SaralPdf({"CASH 1 05/04/2023 Cash 3,000.00 Sales Account 2,000.00 Cash sale", "Rent 500.00 Sales Account 1,500.00 Chq 123",
+                            "BANK 2 20/04/2023 HDFC Bank 1,000.00 Ram Traders 1,000.00 From Ram", "Rent 200.00 Cash200.00 April 2023",
+                            "JRNL 3 30/03/2024 Rent 700.00 Cash 500.00 Rent April", "Cash 200.00",
+                            "BANK 4 31/03/2024 HDFC-50100 100.00 Cash 100.00 Deposit", "BANK 5 31/03/2024 SBI 50200 100.00 Cash 100.00 Deposit"})
+        Import("Opt6", SaralMaster(), Pdf, "Yes").Dispose()
+        Assert.Equal({"1|Cash|3000", "1|Sales Account|-2000", "1|Rent|500", "1|Sales Account|-1500", "2|HDFC Bank|1000", "2|Ram Traders|-1000",
+                      "2|Rent|200", "2|Cash|-200", "3|Rent|700", "3|Cash|-500", "3|Cash|-200", "4|HDFC-50100|100", "4|Cash|-100",
+                      "5|SBI 50200|100", "5|Cash|-100"},
+                     Company.Rows("Select * from Trvchr_T01 order by M_id, Amount desc").Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("OrgVno"), Trim(r("Name")), Val(r("Amount")))))
+    End Sub
+
+    <Fact>
+    Public Sub SaralAccountListThatCannotBeReadKeepsTheBooks()
+        Dim frm = Import("Opt6", SaralMaster(), "", "Yes")
+        IO.File.WriteAllText(IO.Path.Combine(Dir, "Broken.xls"), "not a workbook")
+        Member(frm, "TxtMaster").Text = IO.Path.Combine(Dir, "Broken.xls")
+        Assert.ThrowsAny(Of Exception)(Sub() Member(frm, "CmdOk").PerformClick())
+        frm.Dispose()
+        Assert.Equal(5, Company.Rows("Select * from Maacct_T01").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub ExcelDayBookTakesARowWithoutVoucherKey()
+        Dim Rows = Vouchers.Select(Function(v, i) If(i = Vouchers.Length - 1, v.Take(10).ToArray(), v)).ToArray()
+        Dim frm = Import("Opt5", Template("Ledger_Group.xls", Accounts), Template("DayBook.xls", Rows), "Yes", "Yes")
+        frm.Dispose()
+        Assert.Equal(7, Company.Rows("Select * from Trvchr_T01").Rows.Count)
+    End Sub
+
+    <Fact>
+    Public Sub OlderExcelDayBookNumbersEachVoucher()
+        Company.Prepare()
+        Dim frm = Screen.Open("03")
+        Member(frm, "TxtPath1").Text = Template("DayBook.xls", {
+            New Object() {"04/05/2023", 3000, "Cash", "", "", "Cash sale", "", "", "Sales", "admin", "V1"},
+            New Object() {"04/05/2023", -3000, "Sales Account", "", "", "Cash sale", "", "", "Sales", "admin", "V1"},
+            New Object() {"04/20/2023", 1000, "HDFC Bank", "", "", "From Ram", "", "", "Receipt", "admin", "V2"},
+            New Object() {"04/20/2023", -1000, "Ram Traders", "", "", "From Ram", "", "", "Receipt", "admin", "V2"}})
+        frm.JALRIVIAXlsImport_DayBook()
+        frm.Dispose()
+        Assert.Equal({"1|V1", "1|", "2|V2", "2|"},
+                     Company.Rows("Select * from Trvchr Where Code='T01' order by M_id").Rows.Cast(Of DataRow).Select(Function(r) Val(r("Vno")) & "|" & r("OrgVno")))
     End Sub
 
     <Fact>
@@ -111,6 +154,31 @@ Public Class JalriviaImportTests
         Assert.Equal({"1|8000|-500|7500", "2|-1000|-200|-1200"},
                      Days.Rows.Cast(Of DataRow).Select(Function(r) String.Join("|", r("AcID"), Val(r("AmtOp")), Val(r("AmtDr")), Val(r("AmtClose")))))
     End Sub
+
+    ''' <summary>The accounts as Saral's account list: A name, D balance "1,234.00 (Dr)", G group, I GSTIN, J PAN.</summary>
+    Private Function SaralMaster() As String
+        Dim Saral = Accounts.Select(Function(a) New Object() {a(0), "", "", Format(Math.Abs(CInt(a(1))), "#,##0.00") & If(CInt(a(1)) < 0, " (Cr)", " (Dr)"), "", "", a(2), "", a(4), a(5)})
+        Return Xls(IO.Path.Combine(Dir, "Saral.xls"), {New Object() {"Account Name", "", "", "Balance", "", "", "Group", "", "GSTIN", "PAN"}}.Concat(Saral).ToArray())
+    End Function
+
+    ''' <summary>A Saral day book PDF: each page its headings, then the given lines.</summary>
+    Private Function SaralPdf(ParamArray pages()() As String) As String
+        Dim Head = {"Day Book from 01/04/2023 to 31/03/2024", "Test Company", "Book Vou.No. Date Debit A/c. Credit A/c. Amount Remarks"}
+        Dim Pdf = IO.Path.Combine(Dir, "DayBook.pdf")
+        Dim Doc As New iTextSharp.text.Document()
+        Using Out = IO.File.Create(Pdf)
+            iTextSharp.text.pdf.PdfWriter.GetInstance(Doc, Out)
+            Doc.Open()
+            For Each Page In pages
+                If Page IsNot pages(0) Then Doc.NewPage()
+                For Each Line In Head.Concat(Page)
+                    Doc.Add(New iTextSharp.text.Paragraph(Line))
+                Next
+            Next
+            Doc.Close()
+        End Using
+        Return Pdf
+    End Function
 
     ''' <summary>The shipped blank template (Reports folder) with the rows filled in below its header row.</summary>
     Private Function Template(name As String, rows As Object()()) As String
