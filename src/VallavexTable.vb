@@ -30,14 +30,14 @@ tryagain:
             dReader.Close()
         Catch ex As Exception
             ' Retries once, only for this exact driver message. Reopening the connection drops its
-            ' pending results. Other exceptions are caught and ignored, so the table may be left
-            ' cleared or partly loaded.
+            ' pending results. Other exceptions go on to the caller.
             If Not errFund And ex.Message = "ERROR [HY000] [Microsoft][ODBC SQL Server Driver]Connection is busy with results for another hstmt" Then
                 errFund = True
                 CNN.Close()
                 CNN.Open()
                 GoTo tryagain
             End If
+            Throw
         End Try
     End Sub
 
@@ -163,7 +163,9 @@ tryagain:
         For i = 0 To Rows.Count - 1
             If i = Rows.Count Then Exit For
             If Trim(CStr(Rows(i).Item("T_type"))) = AType And Val(Rows(i).Item("L_AccId")) = rId Then
-                Rows(i).Delete()
+                ' Accepted first, a row added in this session is only marked deleted and keeps its
+                ' index, as the other rows do.
+                Rows(i).AcceptChanges() : Rows(i).Delete()
                 fl_Delete = True
             End If
         Next
@@ -194,7 +196,7 @@ tryagain:
                     ' A non-group head (a_group = 0) has no subtree, so only that row goes.
                     If Rows(i).Item("a_group") = 0 Then Rows(i).Delete() : fl_Delete = True : Check_Key = "" : Exit For
                 End If
-                Rows(i).Delete()
+                Rows(i).AcceptChanges() : Rows(i).Delete()
                 fl_Delete = True
                 Check_Key = ""
             End If
@@ -228,7 +230,7 @@ tryagain:
             ' Only rows whose A_Name equals Name are removed. Descendants with other names stay.
             If Rows(i).Item("A_Type") = Trim(AType) And CurrentKey = Check_Key And Rows(i).Item("A_Name") = Trim(Name) Then
                 If Rows(i).Item("A_key") = CurrentKey Then get_Order = CDbl(Rows(i).Item("A_order"))
-                Rows(i).Delete()
+                Rows(i).AcceptChanges() : Rows(i).Delete()
             End If
         Next
         Sort()
@@ -513,9 +515,9 @@ tryagain:
                 ' 3.
                 For i = rNode.NextNode.Index To rNode.Parent.Nodes.Count - 1
                     ReplaceFrom = rNode.Parent.Nodes(i).Name
-                    ReplaceTo = rNode.Parent.Name & "." & i
+                    ReplaceTo = rNode.Parent.Name & "." & (i - 1)
                     For ii As Integer = 0 To Rows.Count - 1
-                        If Value(ii, "A_Type") = AType And ReplaceFrom = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom)) Then
+                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
                             Rows(ii).BeginEdit()
                             If ReplaceFrom = Rows(ii).Item("A_key") Then Rows(ii).Item("A_Order") = i
                             NewKey = Replace(CType(Rows(ii).Item("A_key"), String), ReplaceFrom, ReplaceTo)
@@ -536,7 +538,7 @@ tryagain:
                     ReplaceFrom = rNode.Parent.Parent.Nodes(i).Name
                     ReplaceTo = rNode.Parent.Parent.Name & "." & CType(i + 1, String)
                     For ii As Integer = 0 To Rows.Count - 1
-                        If Value(ii, "A_Type") = AType And ReplaceFrom = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom)) Then
+                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
                             Rows(ii).BeginEdit()
                             If ReplaceFrom = Rows(ii).Item("A_key") Then Rows(ii).Item("A_Order") = i + 2
                             NewKey = Replace(CType(Rows(ii).Item("A_key"), String), ReplaceFrom, ReplaceTo)
@@ -552,7 +554,7 @@ tryagain:
             ' A_Order is index + 2.
             ReplaceTo = rNode.Parent.Parent.Name & "." & CType(rNode.Parent.Index + 1, String)
             For i = 0 To Rows.Count - 1
-                If Value(i, "A_Type") = AType And ReplaceFrom = Mid(CType(Rows(i).Item("A_key"), String), 1, Len(ReplaceFrom)) Then
+                If Value(i, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(i).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(i).Item("A_key")) Then
                     Rows(i).BeginEdit()
                     If ReplaceFrom = Rows(i).Item("A_key") Then
                         Rows(i).Item("A_Order") = rNode.Parent.Index + 2
