@@ -43,7 +43,7 @@ Friend Class VallavexGrid
         For R = 0 To rReadOnlyCols.Length - 1
             C = rReadOnlyCols(R)
             ' Indices outside the column range are skipped instead of raising an error.
-            If C > -1 And C < GObj.Columns.Count Then GObj.Columns(C).ReadOnly = False
+            If C > -1 And C < GObj.Columns.Count Then GObj.Columns(C).ReadOnly = True
         Next
     End Sub
     Private Sub SETGrid(ByRef GridObj As DataGridView, ByVal rCols As Integer, Optional ByVal rRows As Integer = -1, Optional ByVal rHeader As Boolean = True, Optional ByVal AllowUserAddRow As Boolean = True, Optional ByVal rHeight As Double = 15)
@@ -53,7 +53,6 @@ Friend Class VallavexGrid
         GObj.Rows.Clear()
         GObj.MultiSelect = False
         GObj.ColumnCount = rCols
-        If rRows > -1 Then GObj.RowCount = IIf(rRows = 0, 1, rRows)
         GObj.ColumnHeadersVisible = rHeader
         GObj.RowHeadersVisible = False
 
@@ -67,6 +66,7 @@ Friend Class VallavexGrid
 
         GObj.AllowUserToAddRows = AllowUserAddRow
         GObj.Rows.Clear()
+        If rRows > -1 Then GObj.RowCount = IIf(rRows = 0, 1, rRows)
 
     End Sub
 
