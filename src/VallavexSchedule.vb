@@ -42,7 +42,7 @@ Friend Class VallavexSchedule
             End If
             For i = 0 To RAccName.Rows.Count - 1
 
-                If RAccName.Rows(i)("v_TempCode") <> "" Then
+                If RAccName.Rows(i)("v_TempCode") & "" <> "" Then
                     'Schedule Name Searching in A/c Name
                     Rst_Sch.OpenTable("SELECT a_name,A_key,A_type FROM " & TName & " WHERE rtrim(Code)='" & Trim(GlCode) & "' AND  A_name IS NOT NULL AND A_tempCode='" & Trim(RAccName.Rows(i)("v_TempCode") & "") & "' " & FormingQry & " ", CnnSQL)
                     If Rst_Sch.Rows.Count > 0 Then
@@ -50,7 +50,7 @@ Friend Class VallavexSchedule
                         MSumPB = SUM(Trim(Rst_Sch.Rows(0)("A_Type")), "SELECT sum(A_pbal) As rSum FROM " & TName & " WHERE A_Group=0" & " AND A_Key Like '" & Rst_Sch.Rows(0)("A_Key") & "%' " & "AND rtrim(Code)='" & Trim(GlCode) & "'  AND A_Type='" & Trim(Rst_Sch.Rows(0)("A_Type")) & "' " & FormingQry & " ")
                         SchIsBlank = False
                         If Val(MSum) = 0 And Val(MSumPB) = 0 Then
-                            SchIsBlank = Get_SchBalnk(Rst_Sch.Rows(0)("A_Key"), Trim(Rst_Sch.Rows(0)("A_Type")))
+                            SchIsBlank = Get_SchBalnk(Rst_Sch.Rows(0)("A_Key"), Trim(Rst_Sch.Rows(0)("A_Type")), TName)
                         End If
                         If Val(MSum) <> 0 Or Val(MSumPB) <> 0 Or SchIsBlank = True Then
                             Rst_NSch.OpenTable("SELECT Id,A_Id,A_Name,A_pKey,A_Key,A_Type,a_exp FROM " & TName & " WHERE a_group=1 and (a_format=0 or a_temp2 = 'Forming') and A_Exp=0 AND A_Key LIKE '" & Rst_Sch.Rows(0)("A_Key") & "%' " & " AND  rtrim(A_Type)='" & Trim(Rst_Sch.Rows(0)("A_Type")) & "' AND rtrim(Code)='" & Trim(GlCode) & "' " & FormingQry & " ORDER BY A_Psno", CnnSQL)
@@ -63,7 +63,7 @@ Friend Class VallavexSchedule
                                         MSumPB = SUM(Trim(Rst_NSch.Rows(j)("A_Type")), "SELECT sum(A_pbal) As rSum FROM " & TName & " WHERE A_Group=0" & " AND A_Key Like '" & Rst_NSch.Rows(j)("A_key") & ".%' " & "AND rtrim(Code)='" & Trim(GlCode) & "'  AND A_Type='" & Trim(Rst_NSch.Rows(j)("A_Type")) & "' " & FormingQry & " ")
                                         SchIsBlank = False
                                         If Val(MSum) = 0 And Val(MSumPB) = 0 Then
-                                            SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(j)("A_key"), Trim(Rst_NSch.Rows(j)("A_Type")))
+                                            SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(j)("A_key"), Trim(Rst_NSch.Rows(j)("A_Type")), TName)
                                         End If
                                         If Val(MSum) <> 0 Or Val(MSumPB) <> 0 Or SchIsBlank = True Then
                                             If BlankAC_Flg = "WOPY" Then
@@ -160,7 +160,7 @@ NextR:
                             MSumPB = SUM(Trim(Rst_NSch.Rows(b)("A_Type")), "SELECT sum(A_pbal) As rSum FROM " & TName & " WHERE A_Group=0" & " AND A_pKey Like '" & Rst_NSch.Rows(b)("A_key") & "%' " & "AND rtrim(Code)='" & Trim(GlCode) & "'  AND A_Type='" & Trim(Rst_NSch.Rows(b)("A_Type")) & "' " & FormingQry & " ")
                             SchIsBlank = False
                             If Val(MSum) = 0 And Val(MSumPB) = 0 Then
-                                SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(b)("A_key"), Trim(Rst_NSch.Rows(b)("A_Type")))
+                                SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(b)("A_key"), Trim(Rst_NSch.Rows(b)("A_Type")), TName)
                             End If
                             If Val(MSum) <> 0 Or Val(MSumPB) <> 0 Or SchIsBlank = True Then
                                 If BlankAC_Flg = "WOPY" Then
@@ -198,7 +198,7 @@ NextR:
                     MSumPB = SUM(Trim(Rst_Sch.Rows(0)("A_Type")), "SELECT sum(A_pbal) As rSum FROM " & TName & " WHERE A_Group=0" & " AND A_Key Like '" & Rst_Sch.Rows(0)("A_Key") & "%' " & "AND rtrim(Code)='" & Trim(GlCode) & "'  AND A_Type='" & Trim(Rst_Sch.Rows(0)("A_Type")) & "' " & FormingQry & " ")
                     SchIsBlank = False
                     If Val(MSum) = 0 And Val(MSumPB) = 0 Then
-                        SchIsBlank = Get_SchBalnk(Rst_Sch.Rows(0)("A_Key"), Trim(Rst_Sch.Rows(0)("A_Type")))
+                        SchIsBlank = Get_SchBalnk(Rst_Sch.Rows(0)("A_Key"), Trim(Rst_Sch.Rows(0)("A_Type")), TName)
                     End If
                     If Val(MSum) <> 0 Or Val(MSumPB) <> 0 Or SchIsBlank = True Then
                         Rst_NSch.OpenTable("SELECT Id,A_Id,A_Name,A_pKey,A_Key,A_Type,a_exp FROM " & TName & " WHERE A_group=1 and a_format=0 and A_Exp=0 AND A_Key LIKE '" & Rst_Sch.Rows(0)("A_Key") & "%' " & " AND  rtrim(A_Type)='" & Trim(Rst_Sch.Rows(0)("A_Type")) & "' AND rtrim(Code)='" & Trim(GlCode) & "' " & FormingQry & " ORDER BY A_Psno ", CnnSQL)
@@ -210,7 +210,7 @@ NextR:
                                     MSumPB = SUM(Trim(Rst_NSch.Rows(j)("A_Type")), "SELECT sum(A_pbal) As rSum FROM " & TName & " WHERE A_Group=0" & " AND A_pKey Like '" & Rst_NSch.Rows(j)("A_key") & "%' " & "AND rtrim(Code)='" & Trim(GlCode) & "'  AND A_Type='" & Trim(Rst_NSch.Rows(j)("A_Type")) & "' " & FormingQry & " ")
                                     SchIsBlank = False
                                     If Val(MSum) = 0 And Val(MSumPB) = 0 Then
-                                        SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(j)("A_key"), Trim(Rst_NSch.Rows(j)("A_Type")))
+                                        SchIsBlank = Get_SchBalnk(Rst_NSch.Rows(j)("A_key"), Trim(Rst_NSch.Rows(j)("A_Type")), TName)
                                     End If
                                     If Val(MSum) <> 0 Or Val(MSumPB) <> 0 Or SchIsBlank = True Then
                                         If BlankAC_Flg = "WOPY" Then
