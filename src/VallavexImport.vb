@@ -36,6 +36,8 @@ Partial Friend Class VallavexImport
         ''Open the desired workbook
         ws = App.Workbooks.Open(FilePath).Worksheets.Item(1)
         sheetname = ws.name
+        App.Workbooks.Close()
+        App.Quit()
         App = Nothing
         ws = Nothing
         ''End of Excel Loading CODE to find first sheet name
@@ -82,7 +84,7 @@ Partial Friend Class VallavexImport
     End Sub
 
     Private Sub CreateNewCSVFile(ByVal ClientPath As String)
-        Dim mSrcFS As New IO.FileStream(ClientPath, IO.FileMode.Open)
+        Dim mSrcFS As New IO.FileStream(ClientPath, IO.FileMode.Open, IO.FileAccess.Read)
         Dim _sp As New System.IO.FileInfo(ClientPath)
         Dim _bak As System.IO.FileInfo = _sp.CopyTo(ClientPath + "_1", True)
 
@@ -301,6 +303,7 @@ Partial Friend Class VallavexImport
             Try
                 _dApath.ReadXml(FileAccountPath)
             Catch ex As Exception
+                FileAccountPath = CorrectXML(FileAccountPath)
                 _dApath.ReadXml(FileAccountPath)
             End Try
 
@@ -384,8 +387,8 @@ Partial Friend Class VallavexImport
         While Not ObjReader.EndOfStream
             Dim _lineInfo As String = Trim(ObjReader.ReadLine)
             lngPosL = InStr(_lineInfo, ">")
-            lngPosR = InStr(lngPosL, _lineInfo, "<")
-            If lngPosR = 0 Then
+            lngPosR = InStr(lngPosL + 1, _lineInfo, "<")
+            If lngPosR = 0 And Len(_lineInfo) > 1 Then
                 _closeTag = Mid(_lineInfo, Len(_lineInfo) - 1, 1)
             Else
                 _closeTag = ""
@@ -423,6 +426,7 @@ Partial Friend Class VallavexImport
             End If
         End While
         ObjWriter.Close()
+        ObjReader.Close()
         Return _fName
     End Function
 
@@ -757,16 +761,15 @@ Partial Friend Class VallavexImport
                 For k = 0 To rS2.Rows.Count - 1
                     If UCase(rS2.Value(k, "Type") & "") = "" And UCase(Trim(rS2.Value(k, "Name") & "")) = UCase(Trim(rS1.Rows(i).Item("Name"))) Then
                         If Val(rS2.Value(k, "Dr") & "") <> 0 Or Val(rS2.Value(k, "Cr") & "") <> 0 Then
-                            If Not CheckGrExists("Extras") Then
+                            If _id1 = 0 Then
                                 _tcount = _tcount + 1
                                 _id1 = _tcount
-                                'write Extras here
+                                'write Extras here, once in each import, before its first account
                                 ExecuteSQL("INSERT INTO U_Tally(ID1,Id2,T_Type,T_prebal_dr,T_prebal_cr,code,T_name_type,T_Name,T_bal_dr,T_bal_cr) VALUES(" & Val(_tcount) & ", " & 0 & ", '" & ImportType & "',0,0,'" & Trim(GlCode) & "'," & 1 & ", 'Extras'," & 0 & "," & 0 & " )")
-                                _tcount = _tcount + 1
-                                ExecuteSQL("INSERT INTO U_Tally(ID1,Id2,T_Type,T_prebal_dr,T_prebal_cr,code,T_name_type,T_Name,T_bal_dr,T_bal_cr) VALUES(" & Val(_tcount) & ", " & Val(_id1) & ", '" & ImportType & "',0,0,'" & Trim(GlCode) & "'," & 0 & ", '" & Replace(Trim(rS2.Value(k, "Name") & ""), "'", "") & "'," & Math.Abs(Val(rS2.Rows(k).Item("Dr"))) & "," & Val(rS2.Rows(k).Item("Cr")) & " )")
-
-
                             End If
+                            _tcount = _tcount + 1
+                            ExecuteSQL("INSERT INTO U_Tally(ID1,Id2,T_Type,T_prebal_dr,T_prebal_cr,code,T_name_type,T_Name,T_bal_dr,T_bal_cr) VALUES(" & Val(_tcount) & ", " & Val(_id1) & ", '" & ImportType & "',0,0,'" & Trim(GlCode) & "'," & 0 & ", '" & Replace(Trim(rS2.Value(k, "Name") & ""), "'", "") & "'," & Math.Abs(Val(rS2.Rows(k).Item("Dr"))) & "," & Val(rS2.Rows(k).Item("Cr")) & " )")
+
                         End If
 
                     End If
@@ -913,6 +916,9 @@ Partial Friend Class VallavexImport
         browser.Show()
         browser.Navigate(FilePath)
         Clipboard.Clear()
+        Do
+            Application.DoEvents()
+        Loop Until browser.ReadyState = WebBrowserReadyState.Complete
 
         Do
             browser.Document.ExecCommand("SelectAll", False, Nothing)
@@ -975,7 +981,7 @@ Partial Friend Class VallavexImport
             Next i1
 
         Catch ex As Exception
-
+            Throw
         End Try
         browser = Nothing
         _App = Nothing
