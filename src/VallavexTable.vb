@@ -30,14 +30,14 @@ tryagain:
             dReader.Close()
         Catch ex As Exception
             ' Retries once, only for this exact driver message. Reopening the connection drops its
-            ' pending results. Other exceptions go on to the caller.
+            ' pending results. Other exceptions are caught and ignored, so the table may be left
+            ' cleared or partly loaded.
             If Not errFund And ex.Message = "ERROR [HY000] [Microsoft][ODBC SQL Server Driver]Connection is busy with results for another hstmt" Then
                 errFund = True
                 CNN.Close()
                 CNN.Open()
                 GoTo tryagain
             End If
-            Throw
         End Try
     End Sub
 

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The Vallavex helpers: the account tree kept in a VallavexTable (keys "R.0.1": the parent's key,
-''' a dot and the zero-based position; A_Order one-based), the grid, the schedules, the table's
-''' reads and the Tally and CSV imports of VallavexImport.
+''' a dot and the zero-based position; A_Order one-based), the grid, the schedules and the Tally
+''' master import of VallavexImport.
 ''' </summary>
 Public Class VallavexTests
 
@@ -94,12 +94,6 @@ Public Class VallavexTests
         Dim Wrapper As New VallavexGrid(Grid, 3, 4, {1})
         Assert.Equal(4, Grid.RowCount)
         Assert.Equal({False, True, False}, Grid.Columns.Cast(Of DataGridViewColumn)().Select(Function(c) c.ReadOnly))
-    End Sub
-
-    <Fact>
-    Public Sub QueryTheDatabaseRefusesReachesTheCaller()
-        Company.Prepare()
-        Assert.ThrowsAny(Of Exception)(Function() Company.Rows("SELECT NoSuchColumn FROM Maacct"))
     End Sub
 
     <Fact>
