@@ -3,6 +3,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
 
     Sub Fill_DGV4_DGV5()
+        Dim ObjExcelold, ObjWorkbookold, ObjWorksheetold As Object
+        ObjExcelold = CreateObject("Excel.Application")
+        ObjExcelold.Workbooks.Open(TxtMaster.Text)
 
         ExecuteSQL("Delete from Maacct Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct_" & GlCode & "  Where Code='" & GlCode & "'", CnnSQL)
@@ -19,11 +22,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteSQL("Delete from ProcessRSF Where Code='" & GlCode & "'", CnnSQL)
 
         SetDGV4()
-
-
-        Dim ObjExcelold, ObjWorkbookold, ObjWorksheetold As Object
-        ObjExcelold = CreateObject("Excel.Application")
-        ObjExcelold.Workbooks.Open(TxtMaster.Text)
 
         ObjWorkbookold = ObjExcelold.ActiveWorkbook
         ObjWorksheetold = ObjWorkbookold.ActiveSheet
@@ -44,7 +42,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Next
         ttl = Litotal
         PB2.Maximum = ObjWorksheetold.UsedRange.Rows.Count
-        PB2.Minimum = 11
+        PB2.Minimum = ttl
         PB2.Visible = True
         For i = ttl To ObjWorksheetold.UsedRange.Rows.Count
             If IsNothing(ObjWorksheetold.cells(i, 2).value) = False And ObjWorksheetold.cells(i, 2).value <> "Total" Then

@@ -2,6 +2,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Inherits Form
 
     Public Sub Fill_DGV4_DGV5_NewFarVision_Format3()
+        Dim ya As Object
+        ya = CreateObject("Excel.Application")
+        ya.Workbooks.Open(TxtMaster.Text)
         ExecuteSQL("Delete from Maacct_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct2  Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22  Where Code='" & GlCode & "'", CnnSQL)
@@ -17,9 +20,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         SetDGV6()
 
         SetDGV4()
-        Dim ya As Object
-        ya = CreateObject("Excel.Application")
-        ya.Workbooks.Open(TxtMaster.Text)
         Dim yc As Object
         Dim ye As Object
         Dim lastrw As Integer
@@ -73,7 +73,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     End If
                 Loop
                 i1 = DAT1.IndexOf(XYZ) + 1
-                Dim DAT2 As String = ye.Cells(D + 1, 1).value
+                Dim DAT2 As String = ye.Cells(D + 1, 1).value & ""
                 jc = 1
                 Do While True
                     XYZ2 = Mid(Trim(ye.Cells(D + 1, 1).value), jc, 1)
@@ -85,6 +85,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
                 Loop
                 j1 = DAT2.IndexOf(XYZ2) + 1
+                If i1 > UBound(CHP) Then ReDim Preserve CHP(i1)
                 If i1 < j1 Then
                     CP = CP + 1
                     CHP(IIf(i1 = 0, i1, i1 - 1)) = Trim(ye.Cells(D, 1).value)
@@ -122,7 +123,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                         Else
                             Tredp_id = CHP(i1 - 1)
                         End If
-                        If Tredp_id = "" Then
+                        If Tredp_id = "" And i1 - dd > 0 Then
                             dd = dd + 1
                         Else
                             Exit Do

@@ -2,6 +2,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Inherits Form
 
     Public Sub Fill_DGV4_DGV5_NewFarVision()
+        Dim xlapp As Object = CreateObject("Excel.Application")
+        xlapp.Workbooks.Open(TxtMaster.Text)
         ExecuteSQL("Delete from Maacct_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct2 Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
@@ -16,8 +18,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteSQL("Delete from U_GSTR2 Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from ProcessRSF Where Code='" & GlCode & "'", CnnSQL)
         SetDGV4()
-        Dim xlapp As Object = CreateObject("Excel.Application")
-        xlapp.Workbooks.Open(TxtMaster.Text)
         Dim xlwb As Object = xlapp.ActiveWorkbook
         Dim xlws As Object = xlwb.ActiveSheet
         xlws = xlwb.Worksheets.Item(1)
@@ -36,7 +36,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         I = 14
         Dim x As Integer
         K = 0
-        Dim Temp(10) As String
+        Dim Temp(15) As String
         Dim sArray() As String
         Dim R As Integer
         Dim F2 As String

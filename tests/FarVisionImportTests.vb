@@ -182,6 +182,65 @@ Public Class FarVisionImportTests
     End Sub
 
     <Fact>
+    Public Sub OddMasterLayoutsImportAndAMasterThatWillNotOpenKeepsTheData()
+        ' Opt1 with its "Group Name" header on row 2.
+        Dim Master As New List(Of Object()) From {New Object() {Nothing, "M/s Test Company"}, New Object() {Nothing, "Group Name", "Debit", "Credit"}}
+        Master.AddRange(Tree().Select(Function(t) New Object() {Nothing, t(1), t(2), t(3), Nothing, Nothing, Nothing, Nothing, CDbl(t(0) + 1)}))
+        Dim Ledger As New List(Of Object()) From {New Object() {Nothing, "Account Head", "Debit", "Credit"}}
+        Ledger.AddRange(Accounts.Select(Function(a) New Object() {Nothing, a(2)}))
+        Import("Opt1", Workbook("Master1Top.xls", Master.ToArray()), Workbook("Ledger1Top.xls", Ledger.ToArray()), "")
+        AssertMasters(False)
+        ' Opt2 with an account at indent level 11.
+        Master = New List(Of Object())
+        For R = 1 To 12 : Master.Add({"Trial Balance"}) : Next
+        Master.AddRange(Tree().Select(Function(t) New Object() {New String(">"c, t(0)) & t(1), t(2), t(3)}))
+        Master.Add({New String(">"c, 11) & "Deep Ledger", 1.0})
+        Ledger = New List(Of Object())
+        For R = 1 To 13 : Ledger.Add({"Ledger"}) : Next
+        For Each A In Accounts
+            Ledger.Add({A(1)})
+            Ledger.Add({">" & A(2), Amt(A(3)), Amt(A(4))})
+        Next
+        Import("Opt2", Workbook("Master2Deep.xls", Master.ToArray()), Workbook("Ledger2Deep.xls", Ledger.ToArray()), "")
+        AssertMasters(False)
+        ' Opt3 beginning with an indented row, with an empty row, a group indented by twelve spaces,
+        ' and a top-level account row; a group of the same name is held by another company.
+        Master = New List(Of Object()) From {New Object() {"Trial Balance"}, New Object() {"Account Head", "Debit", "Credit"}, New Object() {}, New Object() {"  Suspense", 100.0}}
+        Master.AddRange(Tree().Select(Function(t) New Object() {If(t(0) < 2, "*", "") & New String(" "c, t(0) + 1) & t(1), t(2), t(3)}))
+        Master.AddRange({New Object() {}, New Object() {"*" & New String(" "c, 12) & "Deep Group"}, New Object() {New String(" "c, 13) & "Deep Ledger", 1.0}})
+        Master.AddRange({New Object() {"Difference in Opening Balances", Nothing, 101.0}, New Object() {"Grand Total", 60101.0, 60101.0}})
+        Ledger = New List(Of Object()) From {New Object() {"Account Head", "Debit", "Credit"}}
+        For Each A In Accounts
+            Ledger.Add({A(1)})
+            Ledger.Add({">" & A(2), Amt(A(3)), Amt(A(4))})
+        Next
+        Ledger.AddRange({New Object() {"Deep Group"}, New Object() {">Deep Ledger", 1.0}})
+        Dim LedgerPath = Workbook("Ledger3Odd.xls", Ledger.ToArray())
+        Company.Prepare()
+        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code) VALUES ('Sundry Debtors',99,'T02')", CnnSQL)
+        Try
+            Press("Opt3", Workbook("Master3Odd.xls", Master.ToArray()), LedgerPath, "")
+        Finally
+            ExecuteSQL("Delete from Maacct2 Where Code='T02'", CnnSQL)
+        End Try
+        AssertMasters(True)
+        Assert.Equal("Deep Group", Company.Rows("Select g.Name from Maacct_T01 m, Maacct2 g Where g.Code='T01' and g.Pos=m.Pos and m.Name='Deep Ledger'").Rows(0)(0))
+        ' A master that will not open leaves what the company holds.
+        For Each Opt In {"Opt1", "Opt2", "Opt3"}
+            Dim Frm = Screen.Open("02")
+            Try
+                Member(Frm, Opt).Checked = True
+                Member(Frm, "TxtMaster").Text = IO.Path.Combine(IO.Path.GetTempPath(), "FVNoSuchMaster.xls")
+                Member(Frm, "TxtPath").Text = LedgerPath
+                Assert.ThrowsAny(Of Exception)(Sub() Member(Frm, "CmdOk").PerformClick())
+            Finally
+                Frm.Dispose()
+            End Try
+            Assert.Equal(6, Company.Rows("Select * from Maacct_T01").Rows.Count)
+        Next
+    End Sub
+
+    <Fact>
     Public Sub DayBookWithADateOutsideTheYearIsRefused()
         Import("Opt1", "", "", DayBook(New Object() {#4/2/2024#, "Journal", "J2", "Rent", 100.0}), "OK", "Yes")
         Assert.Contains("Please Select Correct Day Book for Corrent Finincial Year...", Shown)
