@@ -70,8 +70,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 LineArr = Split(Replace(Strline, "'", ""), ",")
                 Skip_Start = True
             End If
-            If Skip_Start = True And (Trim(LineArr(5)) = "" And Trim(LineArr(4)) = "" And Trim(LineArr(3)) = "") Then Exit Do
-            If (LineArr(5) <> "" Or Trim(LineArr(4)) <> "") And Skip_Start = True Then
+            If Skip_Start = True AndAlso (Trim(LineArr(5)) = "" And Trim(LineArr(4)) = "" And Trim(LineArr(3)) = "") Then Exit Do
+            If Skip_Start = True AndAlso (LineArr(5) <> "" Or Trim(LineArr(4)) <> "") Then
                 Dim EntryAt As String = ""
 
                 If Trim(LineArr(0)) <> "" Then
