@@ -104,7 +104,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If GLSt_Date > Sdt Or GLEd_Date < Sdt Then
                     Me.Cursor = Cursors.Default
                     MsgBox("Please Select Correct Day Book for Corrent Finincial Year...")
-
+                    ExcelApp.Application.Workbooks.Close()
+                    ExcelApp.Quit()
                     Exit Sub
                 End If
 
@@ -174,6 +175,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
             cSql = Mid(cSql, 1, Len(cSql) - 1)
             ExecuteSQL("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & cSql & "")
         End If
+        If Len(SNarr) > 0 Then
+            SNarr = Mid(SNarr, 1, Len(SNarr) - 1)
+            SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & DbCr & vbCrLf
+        End If
+        ExecuteSQL(SQLs, CnnSQL)
+        ExcelApp.Application.Workbooks.Close()
+        ExcelApp.Quit()
 
         '-------------------------------------------Create VoucherType Link with Code----------------------------------
         Dim VtypeLink As String

@@ -59,6 +59,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If GLSt_Date > VDate Or GLEd_Date < VDate Then
                     Me.Cursor = Cursors.Default
                     MsgBox("Please Select Correct Day Book for Corrent Finincial Year...")
+                    xlApp.Application.Workbooks.Close()
+                    xlApp.Quit()
                     Exit Sub
                 End If
 
@@ -106,6 +108,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
             End If
             Pb1.Value = Pb1.Value + 1
         Next
+        If Len(BVCHR) > 0 Then
+            BVCHR = Mid(BVCHR, 1, Len(BVCHR) - 1)
+            ExecuteSQL("Update Trvchr Set U_Desc2='" & Replace(BVCHR, "'", "''") & "' where code='" & GlCode & "' and Vno=" & v, CnnSQL)
+        End If
+        xlApp.Application.Workbooks.Close()
+        xlApp.Quit()
 
         rsMain.OpenTable("SELECT DISTINCT  V_Type aa FROM trvchr WHERE code ='" & GlCode & "'  ORDER BY aa", CnnSQL)
         If rsMain.Rows.Count > 0 Then
