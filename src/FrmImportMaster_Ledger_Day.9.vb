@@ -37,7 +37,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Application.DoEvents()
                 dtTrans = "01-Apr-" & CDbl(Mid(GLYear, 1, 4)) - 1
 
-                For J = 1 To 365
+                For J = 1 To DateDiff(DateInterval.Day, dtTrans, DateAdd(DateInterval.Year, 1, dtTrans))
                     StrFromDate = Format(dtTrans, "dd-MMM-yyyy")
                     ExecuteSQL("Insert Into AccDateWiseDetail   (Code,AcID,Date1) VALUES " & _
                             "('" & GlCode & "'," & Val(RtCash22.Rows(I)("M_ID").ToString & "") & _
@@ -103,7 +103,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteSQL("Delete from ProcessTable Where Proc_Comp='" & GlCode & "'", CnnSQL)  '25.4.15
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)  '9.4.15
 
-        ExecuteSQL("Delete from Trvchr" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
+        ExecuteSQL("Delete from Trvchr Where Code='" & GlCode & "'", CnnSQL)
 
         ExecuteSQL("Delete from setup Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from AccDateWiseDetail where  code = '" & Trim(GlCode) & "'", CnnSQL)
