@@ -58,6 +58,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ' Runs after the mapping loop, so it fills only ledgers still without a parent; an
         ' unmatched "Cash" gets Parent "Cash".
         ExecuteSQL("Update Maacct2 Set Parent=Name Where Code='" & GlCode & "' and (Parent='' or Parent is Null)", CnnSQL)
+        Excel.Application.Workbooks.Close()
+        Excel.Quit()
     End Sub
 
 End Class
