@@ -45,9 +45,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         wsht.Range("C1", "D" & wsht.usedRange.rows.count).Replace(",", "")
         wsht.Range("A1", "A" & wsht.usedRange.rows.count).NumberFormat = "dd/mm/yyyy;@"
-        ' This writes the cleaned sheet back into the source workbook itself before the CSV copy
-        ' is made.
-        wkBk.Save()
 
         strSaveFile = Directory.GetCurrentDirectory + "\DataMigration.csv"
         ' 6 is xlCSV. With DisplayAlerts off, an existing file is overwritten without a prompt.
@@ -77,7 +74,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim mysheet As Object = wkBk.Sheets("Sheet1")
         ' Here commas become spaces rather than being removed.
         mysheet.Range("C1", "D" & mysheet.usedRange.rows.count).Replace(",", " ")
-        wkBk.Save()
         MsgBox("5")
         Dim strSaveFile As String
         strSaveFile = Directory.GetCurrentDirectory + "\DataMigration.csv"
