@@ -392,12 +392,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
                         ' asked for correct files.
                         If IsImport = True Then
 
-                            ' Derived rows for this company are removed before Fill_AccSmry and
-                            ' SetAcSettings rebuild them from the imported data.
+                            ' Derived rows for this company, and the vouchers an earlier import left
+                            ' in Trvchr_<code>, are removed before Fill_AccSmry and SetAcSettings
+                            ' rebuild them from the imported data.
                             ExecuteSQL("Delete from ProcessTable Where Proc_Comp='" & GlCode & "'", CnnSQL)
 
                             ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
-                            ExecuteSQL("Delete from Trvchr" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
+                            ExecuteSQL("Delete from Trvchr_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
                             ExecuteSQL("Delete from setup Where Code='" & GlCode & "'", CnnSQL)
                             ExecuteSQL("Delete from AccDateWiseDetail where  code = '" & Trim(GlCode) & "'", CnnSQL)
                             ExecuteSQL("Delete from AccSmry where  code = '" & Trim(GlCode) & "'", CnnSQL)
