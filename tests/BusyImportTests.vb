@@ -55,8 +55,9 @@ Public Class BusyImportTests
             {"Local Debtors", "N", "Sundry Debtors"},
             {"Office Expenses", "N", "Indirect Expenses"},
             {"Sundry Creditors", "N", "Current Liabilities"})
+        ' The title cell holds a line break, so its CSV record spans two lines.
         Member(Frm, "TxtPath1").Text = Workbook("Busy6DayBook.xls",
-            New Object()() {New Object() {"Day Book"}, New Object() {"Date", "Vch Type", "Vch No", "Account", "Debit", "Credit"}}.Concat(vouchers).ToArray())
+            New Object()() {New Object() {"Day Book" & vbLf & "1-Apr-2023 to 31-Mar-2024"}, New Object() {"Date", "Vch Type", "Vch No", "Account", "Debit", "Credit"}}.Concat(vouchers).ToArray())
         Reply(answers)
         Member(Frm, "CmdOk").PerformClick()
         Return Frm
@@ -126,5 +127,73 @@ Public Class BusyImportTests
         Finally
             Frm.Dispose()
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExcelDayBookReadersWriteTheLastVouchersRemark()
+        ' BUSYXlsImport_DayBook and BUSYXlsImport_DayBook_New on the shared Trvchr: dates read as
+        ' mm/dd/yyyy text, a row read only with a Debit cell, the last used row (a total) not read.
+        Company.Prepare()
+        Dim Frm = Screen.Open("01")
+        Try
+            Member(Frm, "TxtPath1").Text = Workbook("Busy6ExcelDayBook.xls",
+                {"Day Book"}, {"Date", "Vch Type", "Vch No", "Account", "Debit", "Credit"},
+                {"04/05/2023", "Sale", "S-1", "Ramesh Traders", 1500.0}, {Nothing, Nothing, Nothing, "Sales", 0.0, 1500.0},
+                {"03/31/2024", "Jrnl", "J-1", "Office Rent", 300.0}, {Nothing, Nothing, Nothing, "Suresh & Co", 0.0, 300.0},
+                {Nothing, Nothing, Nothing, "Being rent for March", 0.0},
+                {Nothing, Nothing, Nothing, Nothing, 1800.0, 1800.0})
+            Dim Remarks = {"Office Rent|Being rent for March", "Ramesh Traders|", "Sales|", "Suresh & Co|Being rent for March"}
+            CallPrivate(Frm, "BUSYXlsImport_DayBook")
+            Assert.Equal(Remarks, Texts("Select Name, U_Desc2 from Trvchr Where Code='T01'"))
+            Reply("Yes") ' Do you want to clear Daybook first.
+            CallPrivate(Frm, "BUSYXlsImport_DayBook_New")
+            Assert.Equal(Remarks, Texts("Select Name, U_Desc2 from Trvchr Where Code='T01'"))
+        Finally
+            Frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ExcelMasterImportClearsTheSharedVouchersAndDateWiseRowsCoverALeapYear()
+        Company.Prepare()
+        ExecuteSQL("Insert Into Trvchr (M_id,Code,Name,Amount,Type,Date1,Vno) VALUES (1,'T01','Old Account',100,1,'01-Apr-2023',1)", CnnSQL)
+        Dim Frm = Screen.Open("01")
+        Try
+            ' BUSYxlsImport reads the accounts from row 6: A name, C group, D Dr, E Cr.
+            Member(Frm, "TxtMaster").Text = Workbook("Busy5Accounts.xls",
+                {"List of Accounts"}, {}, {}, {}, {"Name", "Alias", "Group", "Op. Bal. (Dr)", "Op. Bal. (Cr)"},
+                {"Cash", Nothing, "Cash-in-Hand", 5000.0}, {"Capital A/c", Nothing, "Capital Account", Nothing, 5000.0})
+            CallPrivate(Frm, "BUSYxlsImport")
+            Assert.Empty(Texts("Select Name from Trvchr Where Code='T01'"))
+            Assert.Equal({"Capital A/c|-5000", "Cash|5000"}, Texts("Select Name, Amount from Maacct Where Code='T01'"))
+
+            ' Button2's date-wise rows: the cash account's group typed Cash, a receipt on 31 March 2024.
+            ExecuteSQL("Insert Into Maacct22 (Code,Name,Type,Pos) Select Code, Name, 'Cash', Pos from Maacct2 Where Code='T01' and Name='Cash-in-Hand'", CnnSQL)
+            ExecuteSQL("Insert Into Trvchr (M_id,Code,Name,Amount,Type,Date1,Vno,AccountID) Select 1, Code, Name, 700, 1, '31-Mar-2024', 1, '1' from Maacct Where Code='T01' and Name='Cash'", CnnSQL)
+            CallPrivate(Frm, "Create_DateWiseCashBankAc")
+            Assert.Equal({"366"}, Texts("Select count(*) from AccDateWiseDetail Where Code='T01'"))
+            Assert.Equal({"31-03-2024|700|5000|5700"}, Texts("Select Date1, AmtDr, AmtOp, AmtClose from AccDateWiseDetail Where Code='T01' and Date1='31-Mar-2024'"))
+        Finally
+            Frm.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub DayBookConversionLeavesTheUsersWorkbookAsItWas()
+        ' No "Date" in column A: the conversion drops column A, in the CSV only.
+        Dim Path = Workbook("Busy6SrDayBook.xls",
+            {"Sr", "Date", "Vch Type", "Vch No", "Account", "Debit", "Credit"},
+            {"1", "04/05/2023", "Jrnl", "J,7", "Rent, Office", 1000.0})
+        Dim Frm = Screen.Open("01")
+        Try
+            Member(Frm, "TxtPath1").Text = Path
+            CallPrivate(Frm, "SurroundingSub")
+        Finally
+            Frm.Dispose()
+        End Try
+        Using File = IO.File.OpenRead(Path)
+            Dim Row = New HSSFWorkbook(File).GetSheet("Sheet1").GetRow(1)
+            Assert.Equal({"1", "04/05/2023", "Jrnl", "J,7", "Rent, Office"}, Enumerable.Range(0, 5).Select(Function(c) Row.GetCell(c).StringCellValue))
+        End Using
     End Sub
 End Class

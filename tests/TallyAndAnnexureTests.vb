@@ -135,4 +135,22 @@ Public Class TallyAndAnnexureTests
         Dim Rows = CType(Report.OpenSubreport("Rpt_FixAssets_IT_Sub.rpt").DataSource, DataTable).Rows.Cast(Of DataRow)()
         Assert.Equal({"ANN_IT|Plant & Machinery|Block 15%|127500", "ANN_IT_SUB||Lathe|50000"}, Rows.Select(Function(r) r("F100") & "|" & r("F1") & "|" & r("F10") & "|" & r("N7") & r("N1")))
     End Sub
+
+    <Fact>
+    Public Sub TallyXmlImportClearsTheVouchersOfAnEarlierImport()
+        Company.Prepare()
+        ExecuteSQL("Insert Into Trvchr_T01 (M_id,Code,Name,Amount,Type,Date1,Vno) VALUES (1,'T01','Old Account',100,1,'01-Apr-2023',1)", CnnSQL)
+        Dim frm = Screen.Open("02")
+        Try
+            frm.FImpTy = "T"
+            Member(frm, "TxtMaster").Text = WriteFile("Masters.xml", Masters)
+            Reply("Yes")
+            Member(frm, "CmdOk").PerformClick()
+            Assert.Contains(Shown, Function(s) s.StartsWith("Data Imported successfully."))
+            Assert.Empty(Company.Rows("Select Name from Trvchr_T01 Where Code='T01'").Rows)
+            Assert.Equal("0", Company.Rows("Select Total from AccSmry Where Code='T01' and Name='Total Vouchers'").Rows(0)(0).ToString())
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
 End Class
