@@ -283,9 +283,11 @@ Public Class ClsDBA
         ' Both counts take only rows with a description. The Access table holds the type in
         ' M_Type, the server table in T_Type.
         Call ExecuteReader("SELECT count(m_desc) As rCount FROM Misc WHERE  m_desc IS NOT NULL AND M_Type='" & rType & "'", M_CmdSrc, CnnMDB)
-        If M_CmdSrc.HasRows Then rCount = Val("" & M_CmdSrc("rCount") & "")
+        If M_CmdSrc.Read Then rCount = Val("" & M_CmdSrc("rCount") & "")
+        M_CmdSrc.Close()
         Call ExecuteReader("SELECT count(m_desc) As rCount FROM M_Misc WHERE  m_desc IS NOT NULL AND T_Type='" & rType & "'", M_CmdSrc, CnnSQL)
-        If M_CmdSrc.HasRows Then rCount1 = Val("" & M_CmdSrc("rCount") & "")
+        If M_CmdSrc.Read Then rCount1 = Val("" & M_CmdSrc("rCount") & "")
+        M_CmdSrc.Close()
 
         ' The type is recopied only when the server has fewer rows of it. With the same number or
         ' more, the server rows are kept as they are. A recopy replaces every row of this type, in
