@@ -49,7 +49,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 TxtStr2 = Replace(TxtStr2, "Date", "Date1")
                 cmd.Connection = CnnTemp
                 Command = IIf(InStr(dr.TableName, "-") > 0, Replace(dr.TableName, "-", "_"), Replace(dr.TableName, "Date", "Date1"))
-                cmd.CommandText = "Drop table   " & Replace(Command, ".", "_")
+                cmd.CommandText = "Drop table   " & Replace(Replace(Command, ".", "_"), "GROUP", "mGROUP")
                 cmd.ExecuteNonQuery()
                 cmd.CommandText = TxtStr2
                 cmd.ExecuteNonQuery()
