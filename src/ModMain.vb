@@ -100,6 +100,7 @@ Module ModMain
             If Err.Description = "ERROR [HY000] [Microsoft][ODBC SQL Server Driver]Connection is busy with results for another hstmt" And Reconn = False Then
                 Reconn = True : Cnn.Close() : Cnn.Open() : GoTo 10
             End If
+            Throw
         End Try
     End Sub
     Sub DrawLineFloatNew(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -172,6 +173,7 @@ Module ModMain
             If dRead.FieldCount >= 1 Then For I = 1 To dRead.FieldCount - 1 : dr.Item(I + 1) = dRead(I) : Next
             cmbTable.Rows.Add(dr)
         End While
+        dRead.Close()
     End Sub
 
     '****************Locked combo key press
@@ -344,7 +346,7 @@ L1:
         Dim TQry As New VallavexTable, rValue As Double = 0.0
         TQry.OpenTable("SELECT sum(" & Trim(FldName) & ") FROM " & TName & " WHERE A_Group=0 AND (rtrim(A_Key) Like '" & Trim(pKey) & ".%' or rtrim(A_Key) Like '" & Trim(pKey) & "') AND A_Merge<>1 AND rtrim(A_Type) ='" & Trim(A_type) & "' AND rtrim(Code)='" & Trim(GlCode) & "' AND T_type='ACCOUNT' and a_deb = 1", CnnSQL)
         If TQry.Rows.Count > 0 Then rValue = Val(TQry.Rows(0).Item(0) & "")
-        TQry.OpenTable("SELECT sum(" & Trim(FldName) & ") FROM " & TName & " WHERE A_Group=0 AND rtrim(A_Key) Like '" & Trim(pKey) & ".%' AND A_Merge<>1 AND rtrim(A_Type) ='" & Trim(A_type) & "' AND rtrim(Code)='" & Trim(GlCode) & "' AND T_type='ACCOUNT' and a_deb = 0", CnnSQL)
+        TQry.OpenTable("SELECT sum(" & Trim(FldName) & ") FROM " & TName & " WHERE A_Group=0 AND (rtrim(A_Key) Like '" & Trim(pKey) & ".%' or rtrim(A_Key) Like '" & Trim(pKey) & "') AND A_Merge<>1 AND rtrim(A_Type) ='" & Trim(A_type) & "' AND rtrim(Code)='" & Trim(GlCode) & "' AND T_type='ACCOUNT' and a_deb = 0", CnnSQL)
         If TQry.Rows.Count > 0 Then rValue = Val(rValue) - Val(TQry.Rows(0).Item(0) & "")
         TQry.Dispose()
         Select Case A_type
