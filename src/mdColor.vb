@@ -46,8 +46,8 @@ Module mdColor
     End Sub
 
     ''' <summary>
-    ''' A city counts as present only when a matching row has M_F1 that Val turns into a nonzero
-    ''' number. Otherwise a new row is added with M_F1 set to ''.
+    ''' A city counts as present when a matching row has M_F1 set, '' included. Otherwise a new row
+    ''' is added with M_F1 set to ''.
     ''' </summary>
     Public Sub SaveNewCity(ByVal cityNM As String, ByVal stateNM As String)
 
@@ -58,9 +58,7 @@ Module mdColor
                         "WHERE T_Type='CITY' and upper(rtrim(M_Desc)) ='" & Trim(cityNM).Replace("'", "''") & "' AND M_F1 IS NOT NULL", _
                         CnnSQL)
         If tblCity.Rows.Count > 0 Then
-            ' Appending "" turns DBNull into "" before Val, and Val of "" or non-numeric text is
-            ' 0.
-            If Val(tblCity.Rows(0)("M_F1") & "") <> 0 Then chkFlg = True
+            chkFlg = True
         End If
         If Not chkFlg Then
             ExecuteSQL("INSERT INTO M_Misc(T_Type,m_desc,M_F1) " & _
