@@ -96,9 +96,10 @@ Module mdAutoBkup
         Try
             cmdSQL.ExecuteNonQuery()
             ' The counter advances only after a successful backup. On failure, the same slot is
-            ' reused on the next run and the exception goes no further.
+            ' reused on the next run and the error is shown.
             objIniFile.WriteValue("Backup", "FileNo", nFileNo)
         Catch ex As Exception
+            MsgBox("[" & ex.Message & "]" & vbCrLf & " Error in Backup.", MsgBoxStyle.Critical, GLMDATitle & ":- Information")
         End Try
 
         objIniFile = Nothing
