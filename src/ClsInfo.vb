@@ -167,7 +167,7 @@ Public Class ClsInfo
             ' The status is matched without regard to case. C_Status1 stays "" when nothing
             ' matches.
             oRs.OpenTable("SELECT m_f2 FROM m_misc WHERE upper(m_desc)='" & Replace(CompanyStatus.Trim.ToUpper, "'", "''") & "'", CnnSQL)
-            If oRs.Rows.Count > 0 Then C_Status1 = oRs.Rows(0).Item("m_f2")
+            If oRs.Rows.Count > 0 Then C_Status1 = oRs.Rows(0).Item("m_f2") & ""
             oRs.Clear()
             ' The flag is reset first, so a missing row or a NULL S_MemNo leaves it False.
             CA_Name_MEMFlg = False
