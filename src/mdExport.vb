@@ -154,11 +154,13 @@ Module mdExport
                             Else
                                 IP = "''"
                             End If
-                        ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Then
+                        ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Or DP = "DECIMAL" Or DP = "SINGLE" Then
                             IP = IIf(IsDBNull(RT.Rows(J).Item(k)), 0, RT.Rows(J).Item(k))
                         ElseIf DP = "BOOLEAN" Then
                             If Not IsDBNull(RT.Rows(J).Item(k)) Then
                                 IP = IIf(RT.Rows(J).Item(k), "1", "0")
+                            Else
+                                IP = "0"
                             End If
                         ElseIf DP = "STRING" Then
                             If Not IsDBNull(RT.Rows(J).Item(k)) Then
@@ -208,7 +210,7 @@ Module mdExport
                             DataType = RT.Columns(K).ColumnName
                             CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), "''", "'" & RT.Rows(J).Item(K) & "'")
                         End If
-                    ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Then
+                    ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Or FieldType = "DECIMAL" Or FieldType = "SINGLE" Then
                         DataType = RT.Columns(K).ColumnName
                         CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), 0, RT.Rows(J).Item(K))
                     ElseIf FieldType = "BOOLEAN" Then
@@ -355,7 +357,7 @@ Module mdExport
                             DataType = RT.Columns(K).ColumnName
                             CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), "''", "'" & VallavexDate(Format(RT.Rows(J).Item(K), "dd-MM-yyyy")) & "'")
                         End If
-                    ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Then
+                    ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Or FieldType = "DECIMAL" Or FieldType = "SINGLE" Then
                         DataType = RT.Columns(K).ColumnName
                         CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), 0, RT.Rows(J).Item(K))
                     ElseIf FieldType = "BOOLEAN" Then
@@ -384,8 +386,8 @@ Module mdExport
                 Next K
                 FieldName = "(" & FieldName & ")"
 
-                If flg2 <> "" Then FieldValue = Replace(FieldValue, Gl_Code, SqlText(NewCode))
-                If NewCode <> "" Then FieldValue = Replace(FieldValue, Gl_Code, SqlText(NewCode))
+                If flg2 <> "" Then FieldValue = Replace(FieldValue, "'" & Gl_Code & "'", "'" & SqlText(NewCode) & "'")
+                If NewCode <> "" Then FieldValue = Replace(FieldValue, "'" & Gl_Code & "'", "'" & SqlText(NewCode) & "'")
                 ExecuteSQL("INSERT INTO " & TableName & FieldName & " VALUES(" & FieldValue & ")", CnnSQL)
             Next
             RT.Dispose()
@@ -427,11 +429,13 @@ Module mdExport
                         Else
                             IP = "''"
                         End If
-                    ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Then
+                    ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Or DP = "DECIMAL" Or DP = "SINGLE" Then
                         IP = IIf(IsDBNull(RT.Rows(J).Item(k)), 0, RT.Rows(J).Item(k))
                     ElseIf DP = "BOOLEAN" Then
                         If Not IsDBNull(RT.Rows(J).Item(k)) Then
                             IP = IIf(RT.Rows(J).Item(k), "1", "0")
+                        Else
+                            IP = "0"
                         End If
                     ElseIf DP = "STRING" Then
                         If Not IsDBNull(RT.Rows(J).Item(k)) Then
@@ -478,7 +482,7 @@ Module mdExport
                             NP = RT.Columns(k).ColumnName
                             IP = IIf(IsDBNull(RT.Rows(J).Item(k)), "''", "'" & VallavexDate((Format(RT.Rows(J).Item(k), "dd-MM-yyyy"))) & "'")
                         End If
-                    ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Then
+                    ElseIf InStr(DP, "INT") > 0 Or DP = "DOUBLE" Or DP = "DECIMAL" Or DP = "SINGLE" Then
                         NP = RT.Columns(k).ColumnName
                         IP = IIf(IsDBNull(RT.Rows(J).Item(k)), 0, RT.Rows(J).Item(k))
                     ElseIf DP = "BOOLEAN" Then
