@@ -174,7 +174,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
             AccLedName = Trim(AccLedName)
             If Asc(Microsoft.VisualBasic.Mid(AccLedName, Len(AccLedName), 1)) = 32 Or Asc(Microsoft.VisualBasic.Mid(AccLedName, Len(AccLedName), 1)) = 13 Then AccLedName = Microsoft.VisualBasic.Mid(AccLedName, 1, Len(AccLedName) - 1)
 
-            SqlStr = SqlStr & "Update MAACCT Set Amount=" & Amt & " where code='" & GlCode & "' and Name='" & Replace(Replace(Trim(AccLedName), "'", ""), "|", "\") & "'" & vbCrLf
+            SqlStr = SqlStr & "Update MAACCT Set Amount=" & IIf(Deb = 1, Amt * (-1), CrAmt * (-1)) & " where code='" & GlCode & "' and Name='" & Replace(Replace(Trim(AccLedName), "'", ""), "|", "\") & "'" & vbCrLf
 
             Cnt = Cnt + 1
             If Cnt >= 500 Then

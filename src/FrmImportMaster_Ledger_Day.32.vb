@@ -42,6 +42,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
             If InStr(ln, "<GROUP NAME=", CompareMethod.Binary) > 0 Then
                 Dim tmpStart As Integer = InStr(ln, "=", CompareMethod.Binary) + 2
                 Dim tmp2 As Integer = InStr(ln, "RESERVEDNAME", CompareMethod.Binary) - 2
+                If tmp2 < 0 Then tmp2 = InStr(tmpStart, ln, """", CompareMethod.Binary)
                 line = Replace(Mid(ln, tmpStart, tmp2 - tmpStart), "&amp;", "&")
                 line = Replace(line, "&apos;", "")
                 line = Replace(line, "&#13;&#10;", "")
