@@ -135,4 +135,31 @@ Public Class TallyAndAnnexureTests
         Dim Rows = CType(Report.OpenSubreport("Rpt_FixAssets_IT_Sub.rpt").DataSource, DataTable).Rows.Cast(Of DataRow)()
         Assert.Equal({"ANN_IT|Plant & Machinery|Block 15%|127500", "ANN_IT_SUB||Lathe|50000"}, Rows.Select(Function(r) r("F100") & "|" & r("F1") & "|" & r("F10") & "|" & r("N7") & r("N1")))
     End Sub
+
+    <Fact>
+    Public Sub TallyMasterAndOpeningTrialBalanceGiveTheLedgersTheirGroupsAndSignedBalances()
+        Company.Prepare()
+        ' A group line without RESERVEDNAME, and an opening trial balance with a debit and a credit.
+        Dim Master = WriteFile("Masters.xml", Masters.Replace("<GROUP NAME=""Indirect Expenses"" RESERVEDNAME=""Indirect Expenses"">", "<GROUP NAME=""Indirect Expenses"">"))
+        Dim Opening = WriteFile("Opening.xml", "<ENVELOPE>
+ <DSPACCNAME><DSPDISPNAME>Ravi &amp; Co</DSPDISPNAME></DSPACCNAME>
+ <DSPACCINFO><DSPOPDRAMT><DSPOPDRAMTA>-5000.00</DSPOPDRAMTA></DSPOPDRAMT><DSPOPCRAMT><DSPOPCRAMTA></DSPOPCRAMTA></DSPOPCRAMT></DSPACCINFO>
+ <DSPACCNAME><DSPDISPNAME>Rent</DSPDISPNAME></DSPACCNAME>
+ <DSPACCINFO><DSPOPDRAMT><DSPOPDRAMTA></DSPOPDRAMTA></DSPOPDRAMT><DSPOPCRAMT><DSPOPCRAMTA>1200.00</DSPOPCRAMTA></DSPOPCRAMT></DSPACCINFO>
+</ENVELOPE>")
+        Dim frm = Screen.Open("02")
+        Try
+            frm.FImpTy = "T"
+            Member(frm, "TxtMaster").Text = Master
+            Member(frm, "TxtPath").Text = Opening
+            Reply("Yes")
+            Member(frm, "CmdOk").PerformClick()
+
+            ' Debit balances positive, credit balances negative, as the other imports keep them.
+            Dim Led = Company.Rows("SELECT m.name, m.amount, g.name FROM Maacct m INNER JOIN Maacct2 g ON g.pos = m.pos AND g.code = m.code WHERE m.code = 'T01' ORDER BY m.m_id")
+            Assert.Equal({"Ravi & Co|5000|Sundry Debtors", "Rent|-1200|Indirect Expenses"}, Led.Rows.Cast(Of DataRow)().Select(Function(r) String.Join("|", r.ItemArray)))
+        Finally
+            frm.Dispose()
+        End Try
+    End Sub
 End Class
