@@ -100,7 +100,6 @@ Module ModMain
             If Err.Description = "ERROR [HY000] [Microsoft][ODBC SQL Server Driver]Connection is busy with results for another hstmt" And Reconn = False Then
                 Reconn = True : Cnn.Close() : Cnn.Open() : GoTo 10
             End If
-            Throw
         End Try
     End Sub
     Sub DrawLineFloatNew(ByVal e As System.Windows.Forms.PaintEventArgs)

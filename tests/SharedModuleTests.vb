@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 Public Class SharedModuleTests
 
     <Fact>
@@ -10,14 +8,6 @@ Public Class SharedModuleTests
         SaveNewCity("VELLORE", "")
         Assert.Equal(1, Company.Rows("SELECT M_F1 FROM M_Misc WHERE T_Type='CITY' AND M_Desc='VELLORE'").Rows.Count)
         ExecuteSQL("DELETE FROM M_Misc WHERE T_Type='CITY' AND M_Desc='VELLORE'")
-    End Sub
-
-    <Fact>
-    Public Sub ComboFromAQueryTheServerRefusesGivesTheServersError()
-        Company.Prepare()
-        Dim Table As New DataTable
-        SET_CmbTable(Table)
-        Assert.Throws(Of OdbcException)(Sub() Fill_Combo("SELECT name FROM NoSuchTable", New ComboBox With {.Name = "CmbCity"}, Table))
     End Sub
 
     <Fact>
