@@ -46,7 +46,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         wsht.Range("C1", "D" & wsht.usedRange.rows.count).Replace(",", "")
         wsht.Range("A1", "A" & wsht.usedRange.rows.count).NumberFormat = "dd/mm/yyyy;@"
 
-        strSaveFile = Directory.GetCurrentDirectory + "\DataMigration.csv"
+        strSaveFile = Application.StartupPath + "\DataMigration.csv"
         ' 6 is xlCSV. With DisplayAlerts off, an existing file is overwritten without a prompt.
         wkBk.SaveAs(strSaveFile, 6)
         wkBk.Close()
@@ -76,7 +76,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         mysheet.Range("C1", "D" & mysheet.usedRange.rows.count).Replace(",", " ")
         MsgBox("5")
         Dim strSaveFile As String
-        strSaveFile = Directory.GetCurrentDirectory + "\DataMigration.csv"
+        strSaveFile = Application.StartupPath + "\DataMigration.csv"
         wkBk.SaveAs(strSaveFile, Excel.XlFileFormat.xlCSV)
         MsgBox("6")
         wkBk.Close()

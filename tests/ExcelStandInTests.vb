@@ -36,7 +36,8 @@ Public Class ExcelStandInTests
         Return Path
     End Function
 
-    ''' <summary>Runs SurroundingSub on the workbook and gives the lines of DataMigration.csv.</summary>
+    ''' <summary>Runs SurroundingSub on the workbook, with the current directory elsewhere (as a file
+    ''' dialog leaves it), and gives the lines of DataMigration.csv beside the program.</summary>
     Private Shared Function Converted(workbook As String) As String()
         Dim Frm = Screen.Open("01")
         Dim Here = IO.Directory.GetCurrentDirectory()
@@ -44,7 +45,7 @@ Public Class ExcelStandInTests
             IO.Directory.SetCurrentDirectory(Folder)
             Member(Frm, "TxtPath1").Text = workbook
             CallPrivate(Frm, "SurroundingSub")
-            Return IO.File.ReadAllLines(IO.Path.Combine(Folder, "DataMigration.csv"))
+            Return IO.File.ReadAllLines(IO.Path.Combine(Application.StartupPath, "DataMigration.csv"))
         Finally
             IO.Directory.SetCurrentDirectory(Here)
             Frm.Dispose()
