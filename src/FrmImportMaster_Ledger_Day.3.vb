@@ -58,12 +58,14 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Exit Do
                 End If
                 If MasterAdded = True Then Exit Do
-            Loop
+            Loop Until objReader.EndOfStream
             Do
-                If CSVLine.Length >= 10 Then Exit Do
+                If CSVLine.Length >= 10 Or objReader.EndOfStream Then Exit Do
                 strline = strline & objReader.ReadLine()
                 CSVLine = Split(Replace(strline, "'", ""), ",")
             Loop
+            ' The file ended before the header or within a record.
+            If MasterAdded = False Or CSVLine.Length < 10 Then Continue Do
 
 
             ''===========================

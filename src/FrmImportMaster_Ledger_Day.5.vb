@@ -46,9 +46,6 @@ Partial Public Class FrmImportMaster_Ledger_Day
         sheet.Range("J1", "J" & sheet.usedRange.rows.count).Replace(",", " ")
         sheet.Range("I1", "I" & sheet.usedRange.rows.count).Replace(",", " ")
 
-        ' Writes the formatting and replacements back into the source workbook before exporting.
-        book.Save()
-
         SaveFileCSV = Application.StartupPath & "\WingsDayBook.csv"
 
         ' File format 6 is Excel's CSV format.
@@ -172,10 +169,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     End If
                 End If
 
-            Loop
+            Loop Until objreader.EndOfStream
             ' A 10-field row is treated as a cell broken across lines, so following lines are
-            ' appended until the field count changes.
-            Do While x_string_arr.Length = 10
+            ' appended until the field count changes or the file ends.
+            Do While x_string_arr.Length = 10 And objreader.EndOfStream = False
                 FileLine = FileLine & objreader.ReadLine
                 x_string_arr = Split(Replace(FileLine, "'", ""), ",")
             Loop
@@ -183,8 +180,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 x_string_arr = Split(Replace(FileLine, "'", ""), ",")
             End If
 
-            ' Rows with a blank voucher number add nothing.
-            If Trim(x_string_arr(2)) <> "" Then
+            ' Rows with a blank voucher number add nothing, nor does a line left at the end of a
+            ' file with no header or ending in short lines.
+            If lpVnoHead = True And x_string_arr.Length > 7 AndAlso Trim(x_string_arr(2)) <> "" Then
 
                 strdate = Trim(x_string_arr(1))
                 ' Text is taken from fixed positions, so the date cell must be dd/mm/yyyy.

@@ -28,6 +28,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Loop
         Rstmid.Close()
         Rstmid = Nothing
+        ' The first row of this run, from which a refused day book is taken out again.
+        Dim FirstMid As Double = m_id
         Dim Vno As Double
         Vno = 0
         Dim RstTable = New VallavexTable
@@ -73,7 +75,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Daybookdate = Mid(Tdate, 4, 2) & "-" & ChkMonth(Mid(Tdate, 1, 2)) & "-" & Mid(Tdate, 7, 4)
                 If GLSt_Date > Daybookdate Or GLEd_Date < Daybookdate Then
                     Me.Cursor = Cursors.Default
+                    ParamCommand("DELETE from trvchr_" & GlCode & " where code=? and m_id>=?", GlCode, FirstMid).ExecuteNonQuery()
                     MsgBox("Please Select Correct Day Book for Corrent Finincial Year...")
+                    WB.Close()
+                    XL.Quit()
                     Exit Sub
                 End If
 
@@ -112,6 +117,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
             Pb1.Value += 1
         Next
+        WB.Close()
+        XL.Quit()
 
         RstTable1.OpenTable("SELECT DISTINCT  V_Type aa FROM trvchr_" & GlCode & " WHERE code ='" & GlCode & "'  ORDER BY aa", CnnSQL)
         Dim Strsql As String

@@ -13,7 +13,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
     ''' <summary>
     ''' Converts the first sheet of the workbook named in TxtMaster into WingsAcc.csv, with commas
-    ''' and CRLF pairs in columns A to J replaced by spaces.
+    ''' and line breaks in columns A to J replaced by spaces.
     ''' </summary>
     Private Sub CreateCVSFor_Wings()
 
@@ -36,13 +36,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ' A comma left in a cell would split it into extra CSV fields. With 250 used rows the
         ' range is A1:J250.
         xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(",", " ")
-        ' A line break left in a cell would split one CSV record across lines.
+        ' A line break left in a cell would split one CSV record across lines. One typed in Excel
+        ' is a single line feed.
         xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(vbCrLf, " ")
-        ' Writes the replacements back into the chosen source workbook itself, not only into the
-        ' CSV.
-        xlBook.Save()
+        xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(vbLf, " ")
 
-        Dim fileName As String = IO.Directory.GetCurrentDirectory + "\WingsAcc.csv"
+        Dim fileName As String = Application.StartupPath + "\WingsAcc.csv"
         ' Format 6 is CSV, which holds a single sheet.
         xlBook.SaveAs(fileName, 6)
         xlBook.Close()
