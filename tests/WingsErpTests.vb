@@ -120,6 +120,7 @@ Public Class WingsErpTests
         ' An account name typed on two lines; a file dialog has left the current folder elsewhere.
         Dim Master = Changed("WingsAccountMaster.xls", "WingsTwoLineName.xls", Sub(s) s.GetRow(14).GetCell(2).SetCellValue("Gupta" & vbLf & "Suppliers"))
         Dim Here = IO.Directory.GetCurrentDirectory()
+        Company.Prepare() ' the program opens its connections at start, before any dialog
         IO.Directory.SetCurrentDirectory(IO.Path.GetTempPath())
         Dim frm As FrmImportMaster_Ledger_Day = Nothing
         Try
