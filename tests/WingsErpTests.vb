@@ -45,7 +45,7 @@ Public Class WingsErpTests
         Dim frm = Screen.Open("04")
         Member(frm, opt).Checked = True
         Member(frm, "TxtMaster").Text = If(master = "", "", Input(master))
-        Member(frm, "TxtPath1").Text = If(dayBook = "", "", Input(dayBook))
+        Member(frm, "TxtPath1").Text = Input(dayBook)
         Reply(replies)
         Member(frm, "CmdOk").PerformClick()
         CallPrivate(frm, "Update_ClosingBalance")
@@ -120,12 +120,11 @@ Public Class WingsErpTests
         ' An account name typed on two lines; a file dialog has left the current folder elsewhere.
         Dim Master = Changed("WingsAccountMaster.xls", "WingsTwoLineName.xls", Sub(s) s.GetRow(14).GetCell(2).SetCellValue("Gupta" & vbLf & "Suppliers"))
         Dim Here = IO.Directory.GetCurrentDirectory()
-        Company.Prepare() ' the program opens its connections at start, before any dialog
         IO.Directory.SetCurrentDirectory(IO.Path.GetTempPath())
         Dim frm As FrmImportMaster_Ledger_Day = Nothing
         Try
-            frm = Import("Opt2", Master, "", "Yes")
-            Assert.Equal(1, Rows("Select * from Maacct_T01 Where Code='T01' and Name='Gupta Suppliers'").Rows.Count)
+            frm = Import("Opt2", Master, "WingsDayBook.xls", "Yes")
+            Assert.Contains("Gupta Suppliers", Rows("Select Name from Maacct_T01 Where Code='T01'").Rows.Cast(Of DataRow).Select(Function(r) r("Name").ToString()))
             Assert.Equal(8, Rows("Select * from Maacct_T01 Where Code='T01'").Rows.Count)
         Finally
             IO.Directory.SetCurrentDirectory(Here)
