@@ -149,10 +149,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         '''''1st Insert Actype at 2nd level
         For i = 6 To oSheet.UsedRange.Rows.Count
-            VallavexRs.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(CStr(oSheet.cells(i, 3).value), "'", "''") & "'", CnnSQL)
+            VallavexRs.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(oSheet.cells(i, 3).value, "'", "''") & "'", CnnSQL)
             If VallavexRs.Rows.Count = 0 Then
                 If Not IsNothing(oSheet.cells(i, 1).value) Then
-                    ExecuteSQL("Insert Into Maacct2 (Name,POS,Code) VALUES ( '" & Replace(CStr(oSheet.cells(i, 3).value), "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "')", CnnSQL)
+                    ExecuteSQL("Insert Into Maacct2 (Name,POS,Code) VALUES ( '" & Replace(oSheet.cells(i, 3).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "')", CnnSQL)
                     Pos = Pos + 1
                 End If
             End If
@@ -164,7 +164,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         For i = 6 To oSheet.UsedRange.Rows.Count
             '''''2nd insert data of maacct
             If Not IsNothing(oSheet.cells(i, 1).value) Then
-                VallavexRs.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(CStr(oSheet.cells(i, 3).value), "'", "''") & "'", CnnSQL)
+                VallavexRs.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(oSheet.cells(i, 3).value, "'", "''") & "'", CnnSQL)
                 If VallavexRs.Rows.Count > 0 Then
                     AmtOp = 0
                     If Val(oSheet.cells(i, 4).value) > Val(oSheet.cells(i, 5).value) Then
@@ -172,7 +172,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Else
                         AmtOp = Val((oSheet.cells(i, 5).value) & "") * -1
                     End If
-                    ExecuteSQL("Insert Into Maacct (M_Id,Name,POS,Code,GSTIN,Amount) VALUES ( " & Mid & "," & "'" & Replace(CStr(oSheet.cells(i, 1).value), "'", "''") & "'," & "" & VallavexRs.Rows(0)("POS").ToString & "," & "'" & GlCode & "'," & "''," & "" & AmtOp & ")", CnnSQL)
+                    ExecuteSQL("Insert Into Maacct (M_Id,Name,POS,Code,GSTIN,Amount) VALUES ( " & Mid & "," & "'" & Replace(oSheet.cells(i, 1).value, "'", "''") & "'," & "" & VallavexRs.Rows(0)("POS").ToString & "," & "'" & GlCode & "'," & "''," & "" & AmtOp & ")", CnnSQL)
                     Mid = Mid + 1
                 End If
             End If

@@ -43,9 +43,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     If UCase(Trim(misheet.cells(R, 1).value)) = UCase(Trim(RsLedger.Rows(L)("Name").ToString & "")) And _
                         UCase(Trim(misheet.cells(R, 2).value)) = "N" Then
                         '--
-                        RsTag.OpenTable("Select * from Jalrivia_BsTags Where TallyHead='" & Replace(CStr(misheet.cells(R, 3).value), "'", "''") & "'", CnnSQL)
+                        RsTag.OpenTable("Select * from Jalrivia_BsTags Where TallyHead='" & Replace(misheet.cells(R, 3).value, "'", "''") & "'", CnnSQL)
                         If RsTag.Rows.Count > 0 Then
-                            ExecuteSQL("Update Maacct2 Set Parent='" & Replace(CStr(misheet.cells(R, 3).value), "'", "''") & "' Where Code='" & GlCode & "' and Name='" & Replace(RsLedger.Rows(L)("Name").ToString, "'", "''") & _
+                            ExecuteSQL("Update Maacct2 Set Parent='" & Replace(misheet.cells(R, 3).value, "'", "''") & "' Where Code='" & GlCode & "' and Name='" & Replace(RsLedger.Rows(L)("Name").ToString, "'", "''") & _
                                         "" & "' ", CnnSQL)
                         End If
                         '---

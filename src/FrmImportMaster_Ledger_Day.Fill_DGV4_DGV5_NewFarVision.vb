@@ -166,9 +166,9 @@ ExitLoop:
                     Dim RParent2 As New VallavexTable
                     RParent2.OpenTable("Select * from Maacct_" & GlCode & " Where Code='" & GlCode & "' and upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(Ar1).Cells(1).Value)), "'", "''") & "'", ModMain.CnnSQL)
                     If RParent2.Rows.Count > 0 Then
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & CStr(Mid) & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & " [" & Replace(DGV4.Rows(Ar1).Cells(0).Value & "", "'", "''") & "]" & "'," & "" & POS & "," & "'" & GlCode & "'," & "" & tdd & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & Mid & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & " [" & Replace(DGV4.Rows(Ar1).Cells(0).Value & "", "'", "''") & "]" & "'," & "" & POS & "," & "'" & GlCode & "'," & "" & tdd & ")", CnnSQL)
                     Else
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & CStr(Mid) & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & "'," & "" & POS & "," & "'" & GlCode & "'," & "" & tdd & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & Mid & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & "'," & "" & POS & "," & "'" & GlCode & "'," & "" & tdd & ")", CnnSQL)
                     End If
                     POS = POS + 1
                     Mid = Mid + 1
@@ -185,9 +185,9 @@ ExitLoop:
                     tdd1 = DD1 + CC1
                     RParent1.OpenTable("Select * from Maacct_" & GlCode & " Where Code='" & GlCode & "' and upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(Ar1).Cells(1).Value)), "'", "''") & "'", ModMain.CnnSQL)
                     If RParent1.Rows.Count > 0 Then
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & CStr(Mid) & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & " [" & Replace(DGV4.Rows(Ar1).Cells(0).Value & "", "'", "''") & "]" & "'," & "" & RParent.Rows(0)("POS") & "," & "'" & GlCode & "'," & "" & tdd1 & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & Mid & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & " [" & Replace(DGV4.Rows(Ar1).Cells(0).Value & "", "'", "''") & "]" & "'," & "" & RParent.Rows(0)("POS") & "," & "'" & GlCode & "'," & "" & tdd1 & ")", CnnSQL)
                     Else
-                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & CStr(Mid) & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & "'," & "" & RParent.Rows(0)("POS") & "," & "'" & GlCode & "'," & "" & tdd1 & ")", CnnSQL)
+                        ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,Amount) VALUES ( " & "" & Mid & "," & "'" & Replace(DGV4.Rows(Ar1).Cells(1).Value & "", "'", "''") & "'," & "" & RParent.Rows(0)("POS") & "," & "'" & GlCode & "'," & "" & tdd1 & ")", CnnSQL)
                     End If
                     Mid = Mid + 1
                 End If

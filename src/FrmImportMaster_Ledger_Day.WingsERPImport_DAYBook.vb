@@ -111,7 +111,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Else
                     Tdr1 = Val(WS.cells(k, 7).value)
                 End If
-                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(CStr(Daybookdate), "'", "''") & "'," & Val(Vno) & ",'" & Replace(Bvendor, "'", "") & "','" & Crvno & "','" & BSManID & "'," & TVehicleNo & ",'" & Btype & "','" & Cvname & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
+                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(Daybookdate, "'", "''") & "'," & Val(Vno) & ",'" & Replace(Bvendor, "'", "") & "','" & Crvno & "','" & BSManID & "'," & TVehicleNo & ",'" & Btype & "','" & Cvname & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
                 m_id += 1
             End If
 
