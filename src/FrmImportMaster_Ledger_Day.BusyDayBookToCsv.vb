@@ -47,8 +47,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         wsht.Range("A1", "A" & wsht.usedRange.rows.count).NumberFormat = "dd/mm/yyyy;@"
 
         strSaveFile = Application.StartupPath + "\DataMigration.csv"
-        ' 6 is xlCSV. With DisplayAlerts off, an existing file is overwritten without a prompt.
-        wkBk.SaveAs(strSaveFile, 6)
+        ' With DisplayAlerts off, an existing file is overwritten without a prompt.
+        wkBk.SaveAs(strSaveFile, Excel.XlFileFormat.xlCSV)
         wkBk.Close()
         xlApp.Quit()
     End Sub

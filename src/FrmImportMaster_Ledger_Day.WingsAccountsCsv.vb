@@ -42,8 +42,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(vbLf, " ")
 
         Dim fileName As String = Application.StartupPath + "\WingsAcc.csv"
-        ' Format 6 is CSV, which holds a single sheet.
-        xlBook.SaveAs(fileName, 6)
+        ' CSV holds a single sheet.
+        xlBook.SaveAs(fileName, Excel.XlFileFormat.xlCSV)
         xlBook.Close()
         ' Without Quit the Excel instance started above keeps running.
         xlApp.Quit()
