@@ -41,9 +41,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(vbCrLf, " ")
         xlSheet.Range("A1", "J" & xlSheet.usedRange.rows.count).Replace(vbLf, " ")
 
-        Dim fileName As String = Application.StartupPath + "\WingsAcc.csv"
         ' CSV holds a single sheet.
-        xlBook.SaveAs(fileName, Excel.XlFileFormat.xlCSV)
+        xlBook.SaveAs(Application.StartupPath + "\WingsAcc.csv", Excel.XlFileFormat.xlCSV)
         xlBook.Close()
         ' Without Quit the Excel instance started above keeps running.
         xlApp.Quit()
