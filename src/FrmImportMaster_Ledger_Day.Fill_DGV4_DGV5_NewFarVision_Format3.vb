@@ -2,9 +2,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Inherits Form
 
     Public Sub Fill_DGV4_DGV5_NewFarVision_Format3()
-        Dim ya As Object
-        ya = CreateObject("Excel.Application")
-        ya.Workbooks.Open(TxtMaster.Text)
+        Dim xlAppMaster As Object
+        xlAppMaster = CreateObject("Excel.Application")
+        xlAppMaster.Workbooks.Open(TxtMaster.Text)
         ExecuteSQL("Delete from Maacct_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct2  Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22  Where Code='" & GlCode & "'", CnnSQL)
@@ -20,15 +20,15 @@ Partial Public Class FrmImportMaster_Ledger_Day
         SetDGV6()
 
         SetDGV4()
-        Dim yc As Object
-        Dim ye As Object
+        Dim xlwbMaster As Object
+        Dim xlsheetMaster As Object
         Dim lastrw As Integer
-        yc = ya.ActiveWorkbook
-        ye = yc.ActiveSheet
-        ye = yc.Worksheets.Item(1)
+        xlwbMaster = xlAppMaster.ActiveWorkbook
+        xlsheetMaster = xlwbMaster.ActiveSheet
+        xlsheetMaster = xlwbMaster.Worksheets.Item(1)
         SetDGV4()
         Dim st As Double = 14
-        PB2.Maximum = ye.UsedRange.Rows.Count
+        PB2.Maximum = xlsheetMaster.UsedRange.Rows.Count
         PB2.Visible = True
         Dim Tredp_id As String
         Tredp_id = ""
@@ -37,9 +37,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim CP As Integer
         Dim CRDR As String
         CP = 0
-        For i As Integer = 1 To ye.UsedRange.Rows.Count - 1
-            If Not IsNothing(ye.Cells(i, 1).value) Then
-                If ye.Cells(i, 1).value = "Account Head" Then
+        For i As Integer = 1 To xlsheetMaster.UsedRange.Rows.Count - 1
+            If Not IsNothing(xlsheetMaster.Cells(i, 1).value) Then
+                If xlsheetMaster.Cells(i, 1).value = "Account Head" Then
                     lastrw = i + 1
                     Exit For
                 End If
@@ -48,15 +48,15 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
 
         st = lastrw + 1
-        ya.visible = True
+        xlAppMaster.visible = True
         PB2.Minimum = st
         Dim CHP(10) As String
 
         Dim RCL As Integer = 2
 
-        For D As Integer = st To ye.UsedRange.Rows.Count
-            If Not IsNothing(ye.Cells(D, 1).value) And Trim(ye.Cells(D, 1).value) <> "Grand Total" Then
-                Dim DAT1 As String = ye.Cells(D, 1).value
+        For D As Integer = st To xlsheetMaster.UsedRange.Rows.Count
+            If Not IsNothing(xlsheetMaster.Cells(D, 1).value) And Trim(xlsheetMaster.Cells(D, 1).value) <> "Grand Total" Then
+                Dim DAT1 As String = xlsheetMaster.Cells(D, 1).value
                 Dim ic As Integer
                 Dim jc As Integer
                 Dim i1 As Object
@@ -65,7 +65,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Dim XYZ2 As String
                 ic = 1
                 Do While True
-                    XYZ = Mid(Trim(ye.Cells(D, 1).value), ic, 1)
+                    XYZ = Mid(Trim(xlsheetMaster.Cells(D, 1).value), ic, 1)
                     If XYZ = "‭" Then
                         ic = ic + 1
                     Else
@@ -73,10 +73,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     End If
                 Loop
                 i1 = DAT1.IndexOf(XYZ) + 1
-                Dim DAT2 As String = ye.Cells(D + 1, 1).value & ""
+                Dim DAT2 As String = xlsheetMaster.Cells(D + 1, 1).value & ""
                 jc = 1
                 Do While True
-                    XYZ2 = Mid(Trim(ye.Cells(D + 1, 1).value), jc, 1)
+                    XYZ2 = Mid(Trim(xlsheetMaster.Cells(D + 1, 1).value), jc, 1)
                     If XYZ2 = "‭" Then
                         jc = jc + 1
                     Else
@@ -88,7 +88,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If i1 > UBound(CHP) Then ReDim Preserve CHP(i1)
                 If i1 < j1 Then
                     CP = CP + 1
-                    CHP(IIf(i1 = 0, i1, i1 - 1)) = Trim(ye.Cells(D, 1).value)
+                    CHP(IIf(i1 = 0, i1, i1 - 1)) = Trim(xlsheetMaster.Cells(D, 1).value)
                     If i1 <= 0 Then
                         Tredp_id = CHP(i1)
                     ElseIf i1 - 1 = 0 Then
@@ -109,9 +109,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                         Tredp_id = CHP(i1 - 1)
                     End If
                 Else
-                    ye.Range("A" & D).Select
-                    If ye.Range("A" & D).Font.Bold Then
-                        CHP(i1 - 1) = Trim(ye.Cells(D, 1).value)
+                    xlsheetMaster.Range("A" & D).Select
+                    If xlsheetMaster.Range("A" & D).Font.Bold Then
+                        CHP(i1 - 1) = Trim(xlsheetMaster.Cells(D, 1).value)
                     End If
                     Dim dd As Integer = 2
                     Do While True
@@ -132,25 +132,25 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     rw = i1 - 1
                     rwx = rw - 1
                 End If
-                ye.Range("A" & D).Select
-                If ye.Range("A" & D).Font.Bold Then
-                    DGV6.Rows.Add(New String() {i1, Trim(ye.Cells(D, 1).value), Tredp_id, ""})
+                xlsheetMaster.Range("A" & D).Select
+                If xlsheetMaster.Range("A" & D).Font.Bold Then
+                    DGV6.Rows.Add(New String() {i1, Trim(xlsheetMaster.Cells(D, 1).value), Tredp_id, ""})
                 End If
-                CRDR = ye.Cells(D, 1).value
+                CRDR = xlsheetMaster.Cells(D, 1).value
                 CRDR = CRDR.Replace(Chr(160), "")
                 Dim CR6(3) As String
                 CR6(0) = Trim(Tredp_id)
                 CR6(1) = Trim(CRDR)
-                CR6(2) = ye.Cells(D, 2).value
-                CR6(3) = ye.Cells(D, 3).value
+                CR6(2) = xlsheetMaster.Cells(D, 2).value
+                CR6(3) = xlsheetMaster.Cells(D, 3).value
                 DGV4.Rows.Add(CR6)
             End If
             PB2.Step = PB2.Step + 1
             PB2.Value = D
         Next
-        ya.Application.Workbooks.Close()
-        ya.Quit()
-        ya = Nothing
+        xlAppMaster.Application.Workbooks.Close()
+        xlAppMaster.Quit()
+        xlAppMaster = Nothing
         SetDGV5()
 
         Dim xlApp As Object
