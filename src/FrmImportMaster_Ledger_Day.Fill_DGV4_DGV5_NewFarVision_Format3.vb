@@ -61,30 +61,30 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Dim jc As Integer
                 Dim i1 As Object
                 Dim j1 As Object
-                Dim XYZ As String
-                Dim XYZ2 As String
+                Dim FirstChr1 As String
+                Dim FirstChr2 As String
                 ic = 1
                 Do While True
-                    XYZ = Mid(Trim(xlsheetMaster.Cells(D, 1).value), ic, 1)
-                    If XYZ = "‭" Then
+                    FirstChr1 = Mid(Trim(xlsheetMaster.Cells(D, 1).value), ic, 1)
+                    If FirstChr1 = "‭" Then
                         ic = ic + 1
                     Else
                         Exit Do
                     End If
                 Loop
-                i1 = DAT1.IndexOf(XYZ) + 1
+                i1 = DAT1.IndexOf(FirstChr1) + 1
                 Dim DAT2 As String = xlsheetMaster.Cells(D + 1, 1).value & ""
                 jc = 1
                 Do While True
-                    XYZ2 = Mid(Trim(xlsheetMaster.Cells(D + 1, 1).value), jc, 1)
-                    If XYZ2 = "‭" Then
+                    FirstChr2 = Mid(Trim(xlsheetMaster.Cells(D + 1, 1).value), jc, 1)
+                    If FirstChr2 = "‭" Then
                         jc = jc + 1
                     Else
                         Exit Do
                     End If
 
                 Loop
-                j1 = DAT2.IndexOf(XYZ2) + 1
+                j1 = DAT2.IndexOf(FirstChr2) + 1
                 If i1 > UBound(CHP) Then ReDim Preserve CHP(i1)
                 If i1 < j1 Then
                     CP = CP + 1
