@@ -91,12 +91,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         k = 1
         Id = 1
-        Dim Str As Integer
+        Dim RowNo As Integer
 
-        For Str = 1 To xlSheet.UsedRange.Rows.Count - 1
-            If Not (IsNothing(xlSheet.cells(Str, 1).value)) Then
-                If xlSheet.cells(Str, 1).value = "Account Name" Then
-                    Id = Str + 1
+        For RowNo = 1 To xlSheet.UsedRange.Rows.Count - 1
+            If Not (IsNothing(xlSheet.cells(RowNo, 1).value)) Then
+                If xlSheet.cells(RowNo, 1).value = "Account Name" Then
+                    Id = RowNo + 1
                     Exit For
                 End If
             End If
@@ -166,17 +166,17 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Application.DoEvents()
 
     End Sub
-    Public Function JALRIVIADate2(ASDF As String) As Date
-        Dim Asdf_A_, ShortDate, n
-        If ASDF = "" Then Exit Function
+    Public Function JALRIVIADate2(rDate As String) As Date
+        Dim DtFormat, ShortDate, n
+        If rDate = "" Then Exit Function
         ShortDate = Format("01 August, 2005", "Short Date")
         n = InStr(1, ShortDate, "8")
         If n > 2 Then
-            Asdf_A_ = "MM-dd-yyyy"
-            JALRIVIADate2 = CType(Format(CDate(ASDF), "MM-dd-yyyy"), Date)
+            DtFormat = "MM-dd-yyyy"
+            JALRIVIADate2 = CType(Format(CDate(rDate), "MM-dd-yyyy"), Date)
         Else
-            Asdf_A_ = "dd-MM-yyyy"
-            JALRIVIADate2 = CType(Format(CDate(ASDF), Asdf_A_), Date)
+            DtFormat = "dd-MM-yyyy"
+            JALRIVIADate2 = CType(Format(CDate(rDate), DtFormat), Date)
         End If
     End Function
 
