@@ -12,12 +12,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim rRow As Double
         Dim tPNO As String
         Dim test As String
-        Dim str4 As Object
-        Dim str5 As Object
-        Dim str8 As Object
-        Dim str9 As Object
-        Dim str11 As Object
-        Dim str10 As Object
+        Dim NameStart As Object
+        Dim NameEnd As Object
+        Dim ParentStart As Object
+        Dim ParentEnd As Object
+        Dim GstinEnd As Object
+        Dim GstinStart As Object
         Dim rst As VallavexTable
         Dim m As Integer = 0
         Dim str_field As String()
@@ -69,13 +69,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
             If InStr(str, "<LEDGER NAME=") > 0 And ChildName = 0 Then
                 'Record Name
-                str4 = InStr(str, "=") + 2
-                str5 = InStr(str, "RESERVEDNAME") - 2
-                If str5 > 0 Then
-                    Nadd = Replace(Mid(str, str4, (str5 - str4)), "&amp;", "&")
+                NameStart = InStr(str, "=") + 2
+                NameEnd = InStr(str, "RESERVEDNAME") - 2
+                If NameEnd > 0 Then
+                    Nadd = Replace(Mid(str, NameStart, (NameEnd - NameStart)), "&amp;", "&")
                 Else
 
-                    Nadd = Replace(Mid(str, str4), "&amp;", "&")
+                    Nadd = Replace(Mid(str, NameStart), "&amp;", "&")
 
                 End If
                 Nadd = Replace(Nadd, "&apos;", "")
@@ -95,9 +95,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     tPNO = ""
                 Else
                     'Pno
-                    str8 = InStr(str, ">") + 1
-                    str9 = InStr(str, "</")
-                    tPNO = Replace(Mid(str, str8, (str9 - str8)), "&amp;", "&")
+                    ParentStart = InStr(str, ">") + 1
+                    ParentEnd = InStr(str, "</")
+                    tPNO = Replace(Mid(str, ParentStart, (ParentEnd - ParentStart)), "&amp;", "&")
                     tPNO = Replace(tPNO, "&apos;", "")
                     tPNO = Replace(tPNO, "&#13;&#10;", "")
                     tPNO = Replace(tPNO, "&#13;", "")
@@ -111,9 +111,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
             'Get Voucher GSTIn No.
 
             If InStr(str, "<PARTYGSTIN>") > 0 Then
-                str10 = InStr(str, ">") + 1
-                str11 = InStr(str, "</")
-                SGSTIN = Mid(str, str10, (str11 - str10))
+                GstinStart = InStr(str, ">") + 1
+                GstinEnd = InStr(str, "</")
+                SGSTIN = Mid(str, GstinStart, (GstinEnd - GstinStart))
                 c = 1
             End If
 
