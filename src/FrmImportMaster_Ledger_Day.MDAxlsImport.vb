@@ -8,9 +8,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim RSL As VallavexTable
         Dim xc As Object, WB As Object, WS As Object
         Dim i As Integer
-        Dim comp1 As Integer
-        Dim comp2 As Integer
-        Dim comp3 As Double
+        Dim Cnt As Integer
+        Dim j As Integer
+        Dim MaxId As Double
 
         ExecuteSQL("Delete from Maacct_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct2 Where Code='" & GlCode & "'", CnnSQL)
@@ -42,9 +42,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         RSL.OpenTable("Select isnull(Max(POS),0) + 1  as [POS] from Maacct2 Where Code='" & GlCode & "'", CnnSQL)
         If RSL.Rows.Count > 0 Then POS = RSL.Rows(0).Item("Pos")
-        comp3 = 0
+        MaxId = 0
         RSL.OpenTable("Select isnull(Max(M_ID),0) + 1  as [Mid] from Maacct_" & GlCode & "  Where Code='" & GlCode & "'", CnnSQL)
-        If RSL.Rows.Count > 0 Then comp3 = RSL.Rows(0).Item("Mid")
+        If RSL.Rows.Count > 0 Then MaxId = RSL.Rows(0).Item("Mid")
 
         PB2.Maximum = WS.UsedRange.Rows.Count + 1
         PB2.Minimum = 1
@@ -66,32 +66,32 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Next
         '========Check Entry Master ======END
 
-        comp1 = 0
+        Cnt = 0
         ST2 = ""
-        For comp2 = 2 To WS.UsedRange.Rows.Count
-            If Not IsNothing(WS.cells(comp2, 1).value) Then
-                RSLM.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(WS.cells(comp2, 3).value, "'", "''") & "'", CnnSQL)
+        For j = 2 To WS.UsedRange.Rows.Count
+            If Not IsNothing(WS.cells(j, 1).value) Then
+                RSLM.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(WS.cells(j, 3).value, "'", "''") & "'", CnnSQL)
                 If RSLM.Rows.Count > 0 Then
 
-                    Dim M_ID2 As Double = 0
-                    If Not IsNothing(WS.cells(comp2, 2).value) Then
-                        M_ID2 = WS.cells(comp2, 2).value & ""
+                    Dim Amount As Double = 0
+                    If Not IsNothing(WS.cells(j, 2).value) Then
+                        Amount = WS.cells(j, 2).value & ""
                     End If
 
-                    ST2 = ST2 & "(" & comp3 & "," & "'" & Replace(WS.cells(comp2, 1).value, "'", "") & "'" & ",'" & RSLM.Rows(0).Item("POS").ToString & "','" & GlCode & "','" & Replace(WS.cells(comp2, 5).value, "'", "") & "','" & Replace(WS.cells(comp2, 6).value, "'", "") & "'," & Val(M_ID2) & "),"
+                    ST2 = ST2 & "(" & MaxId & "," & "'" & Replace(WS.cells(j, 1).value, "'", "") & "'" & ",'" & RSLM.Rows(0).Item("POS").ToString & "','" & GlCode & "','" & Replace(WS.cells(j, 5).value, "'", "") & "','" & Replace(WS.cells(j, 6).value, "'", "") & "'," & Val(Amount) & "),"
 
-                    comp1 = comp1 + 1
-                    If comp1 >= 1000 Then
+                    Cnt = Cnt + 1
+                    If Cnt >= 1000 Then
                         ST2 = Mid(ST2, 1, Len(ST2) - 1)
                         ExecuteSQL("Insert Into Maacct_" & GlCode & "  (M_Id,Name,POS,Code,GSTIN,PAN,Amount) VALUES " & ST2 & "")
 
                         ST2 = ""
-                        comp1 = 0
+                        Cnt = 0
                     End If
-                    comp3 = comp3 + 1
+                    MaxId = MaxId + 1
                 End If
             End If
-            If comp2 Mod 2 = 0 Then
+            If j Mod 2 = 0 Then
                 PB2.Value = PB2.Value + 1
             End If
         Next
