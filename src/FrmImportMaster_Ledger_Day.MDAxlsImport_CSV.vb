@@ -15,23 +15,23 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim OleLnRdData() As String
         Dim OleLnRdData_ As String()
         Dim Amount As Double
-        Dim nsdsad(4) As String
-        nsdsad(0) = "Delete from Maacct_"
-        nsdsad(1) = GlCode
-        nsdsad(2) = " Where Code='"
-        nsdsad(3) = GlCode
-        nsdsad(4) = "'"
-        ExecuteSQL(nsdsad(0) & nsdsad(1) & nsdsad(2) & nsdsad(3) & nsdsad(4), CnnSQL)
+        Dim SqlPart(4) As String
+        SqlPart(0) = "Delete from Maacct_"
+        SqlPart(1) = GlCode
+        SqlPart(2) = " Where Code='"
+        SqlPart(3) = GlCode
+        SqlPart(4) = "'"
+        ExecuteSQL(SqlPart(0) & SqlPart(1) & SqlPart(2) & SqlPart(3) & SqlPart(4), CnnSQL)
         ExecuteSQL("Delete from Maacct2 Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from ProcessTable Where Proc_Comp='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct22 Where Code='" & GlCode & "'", CnnSQL)
-        nsdsad(0) = "Delete from Trvchr"
-        nsdsad(1) = GlCode
-        nsdsad(2) = " Where Code='"
-        nsdsad(3) = GlCode
-        nsdsad(4) = "'"
-        ExecuteSQL(nsdsad(0) & nsdsad(1) & nsdsad(2) & nsdsad(3) & nsdsad(4), CnnSQL)
+        SqlPart(0) = "Delete from Trvchr"
+        SqlPart(1) = GlCode
+        SqlPart(2) = " Where Code='"
+        SqlPart(3) = GlCode
+        SqlPart(4) = "'"
+        ExecuteSQL(SqlPart(0) & SqlPart(1) & SqlPart(2) & SqlPart(3) & SqlPart(4), CnnSQL)
         ExecuteSQL("Delete from setup Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from AccDateWiseDetail where  code = '" & Trim(GlCode) & "'", CnnSQL)
         ExecuteSQL("Delete from AccSmry where  code = '" & Trim(GlCode) & "'", CnnSQL)
