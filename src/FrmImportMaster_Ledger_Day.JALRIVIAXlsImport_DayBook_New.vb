@@ -8,11 +8,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim ObjXL, ObjWB, ObjsHT As Object
         Dim obj As OdbcDataReader
         Dim SQL As String
-        Dim GVno, Ex1, Des, amt1, amt2, Party, VNo, CashBank As String
+        Dim AccName, Ex1, VType, EnteredBy, amt2, RefNo, PartyGSTIN, RefDT As String
         Dim Cnt As Integer
         Dim i, i_id As Integer
-        Dim Day, Cd, VchNo As Double
-        Dim date1, vdate As Object
+        Dim MaxId, Amt, VchNo As Double
+        Dim date1, OrgVno As Object
         Dim sTyp As String
         Dim strDtFrom As String
 
@@ -37,7 +37,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         ExecuteReader("SELECT isnull(max(M_id)+1,1) FROM TRVCHR_" & GlCode & "  WHERE rtrim(code) = '" & Trim(GlCode) & "' ", obj, CnnSQL)
 
         While obj.Read
-            Day = Val(obj(0) & "")
+            MaxId = Val(obj(0) & "")
         End While
         obj.Close()
         obj = Nothing
@@ -55,11 +55,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Cnt = 0
         SQL = ""
         Ex1 = ""
-        Des = ""
-        GVno = ""
-        amt1 = ""
-        CashBank = ""
-        Party = ""
+        VType = ""
+        AccName = ""
+        EnteredBy = ""
+        RefDT = ""
+        RefNo = ""
         Pb1.Visible = True
         Pb1.Maximum = ObjsHT.UsedRange.Rows.Count + 1
         Pb1.Minimum = 1
@@ -87,38 +87,38 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     date1 = ObjsHT.Cells(i, 1).value
                 End If
 
-                GVno = ObjsHT.Cells(i, 3).value
-                Cd = Val(ObjsHT.Cells(i, 2).value)
+                AccName = ObjsHT.Cells(i, 3).value
+                Amt = Val(ObjsHT.Cells(i, 2).value)
                 Ex1 = ObjsHT.Cells(i, 6).value
-                Des = ObjsHT.Cells(i, 9).value
-                amt1 = ObjsHT.Cells(i, 10).value
-                vdate = ObjsHT.Cells(i, 11).value
+                VType = ObjsHT.Cells(i, 9).value
+                EnteredBy = ObjsHT.Cells(i, 10).value
+                OrgVno = ObjsHT.Cells(i, 11).value
                 amt2 = ObjsHT.Cells(i, 7).value
                 If Not IsNothing(ObjsHT.Cells(i, 5).value) And strDtFrom = "DMY" Then
-                    CashBank = "'" & Mid(ObjsHT.Cells(i, 5).value, 1, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 4, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4) & "'"
+                    RefDT = "'" & Mid(ObjsHT.Cells(i, 5).value, 1, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 4, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4) & "'"
                 ElseIf Not IsNothing(ObjsHT.Cells(i, 5).value) Then
-                    CashBank = "'" & Replace(Mid(ObjsHT.Cells(i, 5).value, 4, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 1, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4), "'", "''") & "'"
+                    RefDT = "'" & Replace(Mid(ObjsHT.Cells(i, 5).value, 4, 2) & "-" & ChkMonth(Mid(ObjsHT.Cells(i, 5).value, 1, 2)) & "-" & Mid(ObjsHT.Cells(i, 5).value, 7, 4), "'", "''") & "'"
                 Else
-                    CashBank = "NULL"
+                    RefDT = "NULL"
                 End If
 
-                Party = ObjsHT.Cells(i, 4).value
+                RefNo = ObjsHT.Cells(i, 4).value
 
                 If sTyp = "" Then
                     sTyp = ObjsHT.Cells(i, 11).value
                 Else
                     If sTyp = ObjsHT.Cells(i, 11).value & "" Then
-                        vdate = ""
+                        OrgVno = ""
                     Else
                         sTyp = ObjsHT.Cells(i, 11).value
-                        vdate = ObjsHT.Cells(i, 11).value
+                        OrgVno = ObjsHT.Cells(i, 11).value
                         VchNo = VchNo + 1
                     End If
                 End If
 
-                VNo = ObjsHT.Cells(i, 8).value
+                PartyGSTIN = ObjsHT.Cells(i, 8).value
 
-                SQL = SQL & "(" & Day & ",'" & GlCode & "','" & Replace(Replace(GVno, "'", ""), "|", "\") & "'," & Cd & ",1,'" & Replace(date1 & "", "'", "''") & "'," & Val(VchNo) & ",'" & Replace(Ex1, "'", "") & "','" & Replace(Des, "'", "''") & "','" & Replace(Party, "'", "''") & "'," & CashBank & ",'" & Replace(VNo, "'", "''") & "','" & Replace(amt1, "'", "''") & "','" & Replace(sTyp, "'", "''") & "','" & Replace(vdate & "", "'", "''") & "'),"
+                SQL = SQL & "(" & MaxId & ",'" & GlCode & "','" & Replace(Replace(AccName, "'", ""), "|", "\") & "'," & Amt & ",1,'" & Replace(date1 & "", "'", "''") & "'," & Val(VchNo) & ",'" & Replace(Ex1, "'", "") & "','" & Replace(VType, "'", "''") & "','" & Replace(RefNo, "'", "''") & "'," & RefDT & ",'" & Replace(PartyGSTIN, "'", "''") & "','" & Replace(EnteredBy, "'", "''") & "','" & Replace(sTyp, "'", "''") & "','" & Replace(OrgVno & "", "'", "''") & "'),"
                 Cnt = Cnt + 1
                 If Cnt >= 1000 Then
                     SQL = Mid(SQL, 1, Len(SQL) - 1)
@@ -126,7 +126,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     SQL = ""
                     Cnt = 0
                 End If
-                Day = Day + 1
+                MaxId = MaxId + 1
             End If
             Pb1.Value = Pb1.Value + 1
         Next
