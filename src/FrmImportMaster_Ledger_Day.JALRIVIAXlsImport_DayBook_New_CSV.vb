@@ -5,10 +5,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Inherits System.Windows.Forms.Form
 
     Public Sub JALRIVIAXlsImport_DayBook_New_CSV(ByVal FN As String)
-        Dim mainTot As Double, subTot As Double, Series As String
+        Dim MaxId As Double, Recno As Double, Series As String
 
-        Dim ContLLL As Integer = 0
-        Dim CLL As String
+        Dim Cnt As Integer = 0
+        Dim PartyGSTIN As String
         Dim InsM As String = ""
         Dim partG As String = ""
         Dim NodeName As String = ""
@@ -20,7 +20,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim ExtraCol As String
         Dim RefDT As String = ""
         Dim EnteredBy As String = ""
-        Dim ord As Double = 0
+        Dim VchNo As Double = 0
 
         Dim RsT1 As New VallavexTable
         With RsT1
@@ -35,20 +35,20 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim Dr As OdbcDataReader = Nothing
         ExecuteReader("SELECT isnull(max(M_id)+1,1) FROM TRVCHR_" & GlCode & "  WHERE rtrim(code) = '" & Trim(GlCode) & "' ", Dr, CnnSQL)
         While Dr.Read = True
-            mainTot = Val(Dr(0) & "")
+            MaxId = Val(Dr(0) & "")
         End While
         Dr.Close() : Dr = Nothing
 
         Dim rsT As New VallavexTable
         RsT.OpenTable("SELECT isnull(max(vno)+1,1) as vno FROM TRVCHR_" & GlCode & "  WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
         If RsT.Rows.Count > 0 Then
-            ord = Val(RsT.Value(0, "vno") & "")
+            VchNo = Val(RsT.Value(0, "vno") & "")
         End If
         RsT = Nothing
 
         Dim objReader As StreamReader
         Dim strLine As String
-        Dim xx() As String, Amt As Double, OrgVno As Object, PcentT As Double
+        Dim xx() As String, Amt As Double, OrgVno As Object, AmtVal As Double
 
         objReader = My.Computer.FileSystem.OpenTextFileReader(FN)
         Do While objReader.EndOfStream = False
@@ -56,9 +56,9 @@ LL1:
             strLine = objReader.ReadLine()
 
             xx = Split(Replace(strLine, "'", ""), "|")
-            subTot += 1
+            Recno += 1
 
-            If subTot = 1 Or xx(0) = "Date" Then GoTo LL1
+            If Recno = 1 Or xx(0) = "Date" Then GoTo LL1
             If xx(0) <> "" Then
                 If Mid(xx(0), 1, 2) <> Mid(xx(0), 4, 2) And DateFormat = "" Then
                     If MsgBox("Your Excel Date Format is (dd-MM-yyyy) :- " & Mid(xx(0), 1, 2) & "-" & Mid(xx(0), 4, 2) & "-" & Mid(xx(0), 7, 4), vbYesNo, "Information") = vbYes Then
@@ -81,10 +81,10 @@ LL1:
                 NodeName = xx(2)
                 If InStr(xx(1), "(") > 0 Then
                     Amt = CDbl(Replace(Replace(xx(1), "(", ""), ")", "")) * -1
-                    PcentT = Val(Replace(Amt, ",", ""))
+                    AmtVal = Val(Replace(Amt, ",", ""))
                 Else
                     Amt = Val(Replace(xx(1), ",", ""))
-                    PcentT = Val(Replace(Amt, ",", ""))
+                    AmtVal = Val(Replace(Amt, ",", ""))
                 End If
 
                 partG = xx(5)
@@ -113,23 +113,23 @@ LL1:
                     Else
                         Series = xx(10)
                         OrgVno = xx(10)
-                        ord += 1
+                        VchNo += 1
                     End If
                 End If
 
-                CLL = xx(7)
+                PartyGSTIN = xx(7)
 
-                InsM = InsM & "(" & mainTot & ",'" & GlCode & "','" & Replace(Replace((NodeName), "'", ""), "|", "\") & "'," & PcentT & ",1,'" & DateString & "'," & Val(ord) & ",'" & Replace(partG, "'", "") & "','" & Vtype & "','" & RefNo & "'," & RefDT & ",'" & CLL & "','" & EnteredBy & "','" & Series & "','" & OrgVno & "'),"
+                InsM = InsM & "(" & MaxId & ",'" & GlCode & "','" & Replace(Replace((NodeName), "'", ""), "|", "\") & "'," & AmtVal & ",1,'" & DateString & "'," & Val(VchNo) & ",'" & Replace(partG, "'", "") & "','" & Vtype & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Series & "','" & OrgVno & "'),"
 
-                mainTot += 1
-                ContLLL += 1
-                If ContLLL >= 1000 Then
+                MaxId += 1
+                Cnt += 1
+                If Cnt >= 1000 Then
                     InsM = Mid(InsM, 1, Len(InsM) - 1)
                     ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "  (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & InsM & "")
-                    LblTot.Text = Val(LblTot.Text) + ContLLL
+                    LblTot.Text = Val(LblTot.Text) + Cnt
                     LblTot.Refresh()
                     InsM = ""
-                    ContLLL = 0
+                    Cnt = 0
                 End If
 
             End If
