@@ -7,7 +7,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         Dim mID As Double
         Dim ocell As Object
-        Dim blk10, blk11, blk6, blk15, blk13, blk1, blk9, blk521 As String
+        Dim VType, AccName, RefNo, blk15, PartyGSTIN, EnteredBy, UDesc2, RefDT As String
 
         Dim oExcel As Object
         oExcel = CreateObject("Excel.Application")
@@ -42,7 +42,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End While
         orcadd.Close()
         orcadd = Nothing
-        Dim Parti, [Type] As Object
+        Dim OrgVno, [Type] As Object
 
         Dim amt1 As Double
         Dim srno As Double = 0
@@ -57,12 +57,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
         rsqada = Nothing
 
 
-        blk9 = ""
-        blk10 = ""
-        blk11 = ""
-        blk1 = ""
-        blk521 = ""
-        blk6 = ""
+        UDesc2 = ""
+        VType = ""
+        AccName = ""
+        EnteredBy = ""
+        RefDT = ""
+        RefNo = ""
         Pb1.Visible = True
         Pb1.Maximum = osheet.UsedRange.Rows.Count + 1
         Pb1.Minimum = 1
@@ -71,48 +71,48 @@ Partial Public Class FrmImportMaster_Ledger_Day
         For i = 2 To osheet.UsedRange.Rows.Count
             If Not IsNothing(osheet.cells(i, 1).value) Then
                 ocell = osheet.cells(i, 1).value
-                blk11 = osheet.cells(i, 3).value
+                AccName = osheet.cells(i, 3).value
                 amt1 = Val(osheet.cells(i, 2).value)
-                blk9 = osheet.cells(i, 6).value
-                blk10 = osheet.cells(i, 9).value
-                blk1 = osheet.cells(i, 10).value
-                Parti = osheet.cells(i, 11).value
+                UDesc2 = osheet.cells(i, 6).value
+                VType = osheet.cells(i, 9).value
+                EnteredBy = osheet.cells(i, 10).value
+                OrgVno = osheet.cells(i, 11).value
                 blk15 = osheet.cells(i, 7).value
 
                 If Not IsNothing(osheet.cells(i, 5).value) Then
-                    blk521 = "'" & SqlText(Strings.Mid(osheet.cells(i, 5).value, 4, 2)) & _
+                    RefDT = "'" & SqlText(Strings.Mid(osheet.cells(i, 5).value, 4, 2)) & _
                             "-" & SqlText(ChkMonth(Strings.Mid(osheet.cells(i, 5).value, 1, 2))) & _
                             "-" & SqlText(Strings.Mid(osheet.cells(i, 5).value, 7, 4)) & "'"
                 Else
-                    blk521 = "NULL"
+                    RefDT = "NULL"
                 End If
 
-                blk6 = osheet.cells(i, 4).value
+                RefNo = osheet.cells(i, 4).value
 
                 If [Type] = "" Then
                     [Type] = osheet.cells(i, 11).value
                 Else
                     If [Type] = osheet.cells(i, 11).value Then
-                        Parti = ""
+                        OrgVno = ""
 
                     Else
                         [Type] = osheet.cells(i, 11).value
-                        Parti = osheet.cells(i, 11).value
+                        OrgVno = osheet.cells(i, 11).value
                         srno = srno + 1
                     End If
 
                 End If
 
-                blk13 = osheet.cells(i, 8).value
+                PartyGSTIN = osheet.cells(i, 8).value
 
                 ExecuteSQL("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & _
                 mID & ",'" & GlCode & "','" & _
-                Replace(Replace(blk11, "'", ""), "|", "\") & "'," & _
+                Replace(Replace(AccName, "'", ""), "|", "\") & "'," & _
                amt1 & ",1,'" & _
-               SqlText(ocell) & "'," & Val(srno) & ",'" & Replace(blk9, "'", "") & "','" & SqlText(blk10) & "','" & _
-               SqlText(blk6) & "'," & _
-               blk521 & ",'" & _
-               SqlText(blk13) & "','" & SqlText(blk1) & "','" & SqlText([Type]) & "','" & SqlText(Parti) & "')")
+               SqlText(ocell) & "'," & Val(srno) & ",'" & Replace(UDesc2, "'", "") & "','" & SqlText(VType) & "','" & _
+               SqlText(RefNo) & "'," & _
+               RefDT & ",'" & _
+               SqlText(PartyGSTIN) & "','" & SqlText(EnteredBy) & "','" & SqlText([Type]) & "','" & SqlText(OrgVno) & "')")
 
                 mID += 1
             End If
