@@ -140,7 +140,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
     End Sub
 
     Private Function SqlText(ByVal value As Object) As String
-        Return Replace(CStr(value & ""), "'", "''")
+        Return Replace(value & "", "'", "''")
     End Function
 
     Public Sub SetDGV4()
