@@ -32,7 +32,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         vTable1 = Nothing
         Dim cnt As Integer = 0
-        Dim dtday As String = ""
+        Dim SqlValues As String = ""
         Dim vvremark As String = ""
         Dim vVoucherType As String = ""
         Dim vLedgerName As String = ""
@@ -65,34 +65,33 @@ Partial Public Class FrmImportMaster_Ledger_Day
             vRefNo = ""
             Dim vPartyGSTIN As String = ""
             If InStr(o_sheet.cells(x, 8).value, "Bill No.") > 0 Then
-                Dim gg As String = o_sheet.cells(x, 8).value
-                vBillNo = Mid(gg, InStr(o_sheet.cells(x, 8).value, "Bill No.") + 9)
+                vBillNo = Mid(o_sheet.cells(x, 8).value, InStr(o_sheet.cells(x, 8).value, "Bill No.") + 9)
             End If
             If o_sheet.cells(x, 4).value <> "" Then
                 vLedgerName = o_sheet.cells(x, 4).value
                 vAmount = Val(o_sheet.cells(x, 5).value)
-                dtday = dtday & "(" & vM_Id & ",'" & GlCode & "','" & Replace(Replace(vLedgerName, "'", ""), "|", "\") & "'," & vAmount & ",1,'" & Replace(v_date & "", "'", "''") & "'," & Val(vVno) & ",'" & Replace(vvremark, "'", "") & "','" & Replace(vVoucherType, "'", "''") & "','" & vRefNo & "'," & vRefDate & ",'" & vPartyGSTIN & "','" & vEnteredBy & "','" & Replace(vBillNo, "'", "''") & "','" & Replace(v_refno, "'", "''") & "'),"
+                SqlValues = SqlValues & "(" & vM_Id & ",'" & GlCode & "','" & Replace(Replace(vLedgerName, "'", ""), "|", "\") & "'," & vAmount & ",1,'" & Replace(v_date & "", "'", "''") & "'," & Val(vVno) & ",'" & Replace(vvremark, "'", "") & "','" & Replace(vVoucherType, "'", "''") & "','" & vRefNo & "'," & vRefDate & ",'" & vPartyGSTIN & "','" & vEnteredBy & "','" & Replace(vBillNo, "'", "''") & "','" & Replace(v_refno, "'", "''") & "'),"
                 cnt = cnt + 1
             End If
             If o_sheet.cells(x, 6).value <> "" Then
                 vLedgerName = o_sheet.cells(x, 6).value
                 vAmount = Val(o_sheet.cells(x, 7).value) * -1
-                dtday = dtday & "(" & vM_Id & ",'" & GlCode & "','" & Replace(Replace(vLedgerName, "'", ""), "|", "\") & "'," & vAmount & ",1,'" & Replace(v_date & "", "'", "''") & "'," & Val(vVno) & ",'" & Replace(vvremark, "'", "") & "','" & Replace(vVoucherType, "'", "''") & "','" & vRefNo & "'," & vRefDate & ",'" & vPartyGSTIN & "','" & vEnteredBy & "','" & Replace(vBillNo, "'", "''") & "','" & Replace(v_refno, "'", "''") & "'),"
+                SqlValues = SqlValues & "(" & vM_Id & ",'" & GlCode & "','" & Replace(Replace(vLedgerName, "'", ""), "|", "\") & "'," & vAmount & ",1,'" & Replace(v_date & "", "'", "''") & "'," & Val(vVno) & ",'" & Replace(vvremark, "'", "") & "','" & Replace(vVoucherType, "'", "''") & "','" & vRefNo & "'," & vRefDate & ",'" & vPartyGSTIN & "','" & vEnteredBy & "','" & Replace(vBillNo, "'", "''") & "','" & Replace(v_refno, "'", "''") & "'),"
                 cnt = cnt + 1
             End If
 
             If cnt >= 950 Then
-                dtday = Mid(dtday, 1, Len(dtday) - 1)
-                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "  (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & dtday & "")
-                dtday = ""
+                SqlValues = Mid(SqlValues, 1, Len(SqlValues) - 1)
+                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "  (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & SqlValues & "")
+                SqlValues = ""
                 cnt = 0
             End If
             vM_Id = vM_Id + 1
             Pb1.Value = Pb1.Value + 1
         Next
-        If dtday <> "" Then
-            dtday = Mid(dtday, 1, Len(dtday) - 1)
-            ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "  (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & dtday & "")
+        If SqlValues <> "" Then
+            SqlValues = Mid(SqlValues, 1, Len(SqlValues) - 1)
+            ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "  (m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values" & SqlValues & "")
         End If
 
         vTable.OpenTable("Select Distinct V_Type from Trvchr_" & GlCode & "  Where Code='" & GlCode & "' order by v_type", CnnSQL)
