@@ -62,9 +62,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
     ' The text of a one-line Tally element, cleaned as the master readers clean names.
     Private Function TallyValue(ByVal ln As String) As String
         Dim tmpStart As Integer = InStr(ln, ">", CompareMethod.Binary) + 1
-        Dim tmp1 As Integer = InStr(ln, "</", CompareMethod.Binary)
-        If tmp1 < tmpStart Then Return ""
-        TallyValue = Replace(Mid(ln, tmpStart, tmp1 - tmpStart), "&amp;", "&")
+        Dim tmpEnd As Integer = InStr(ln, "</", CompareMethod.Binary)
+        If tmpEnd < tmpStart Then Return ""
+        TallyValue = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "&amp;", "&")
         TallyValue = Replace(TallyValue, "&apos;", "")
         TallyValue = Replace(TallyValue, "&#13;&#10;", "")
         TallyValue = Replace(TallyValue, "&#13;", "")

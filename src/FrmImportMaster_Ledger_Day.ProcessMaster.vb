@@ -41,9 +41,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
             If InStr(ln, "<GROUP NAME=", CompareMethod.Binary) > 0 Then
                 Dim tmpStart As Integer = InStr(ln, "=", CompareMethod.Binary) + 2
-                Dim tmp2 As Integer = InStr(ln, "RESERVEDNAME", CompareMethod.Binary) - 2
-                If tmp2 < 0 Then tmp2 = InStr(tmpStart, ln, """", CompareMethod.Binary)
-                line = Replace(Mid(ln, tmpStart, tmp2 - tmpStart), "&amp;", "&")
+                Dim tmpEnd As Integer = InStr(ln, "RESERVEDNAME", CompareMethod.Binary) - 2
+                If tmpEnd < 0 Then tmpEnd = InStr(tmpStart, ln, """", CompareMethod.Binary)
+                line = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "&amp;", "&")
                 line = Replace(line, "&apos;", "")
                 line = Replace(line, "&#13;&#10;", "")
                 line = Replace(line, "&#13;", "")
@@ -58,8 +58,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Str1 = ""
                 Else
                     Dim tmpStart As Integer = InStr(ln, ">", CompareMethod.Binary) + 1
-                    Dim tmp1 As Integer = InStr(ln, "</", CompareMethod.Binary)
-                    Str1 = Replace(Mid(ln, tmpStart, tmp1 - tmpStart), "&amp;", "&")
+                    Dim tmpEnd As Integer = InStr(ln, "</", CompareMethod.Binary)
+                    Str1 = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "&amp;", "&")
                     Str1 = Replace(Str1, "&apos;", "")
                     Str1 = Replace(Str1, "&#13;&#10;", "")
                     Str1 = Replace(Str1, "&#13;", "")
@@ -143,9 +143,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
             If InStr(ln, "<LEDGER NAME=", CompareMethod.Binary) > 0 And Status = 0 Then
                 Dim tmpStart As Integer = InStr(ln, "=", CompareMethod.Binary) + 2
-                Dim tmp2 As Integer = InStr(ln, "RESERVEDNAME", CompareMethod.Binary) - 2
-                If tmp2 > 0 Then
-                    line = Replace(Mid(ln, tmpStart, tmp2 - tmpStart), "&amp;", "&")
+                Dim tmpEnd As Integer = InStr(ln, "RESERVEDNAME", CompareMethod.Binary) - 2
+                If tmpEnd > 0 Then
+                    line = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "&amp;", "&")
                 Else
                     line = Replace(Mid(ln, tmpStart), "&amp;", "&")
                 End If
@@ -164,8 +164,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Str1 = ""
                 Else
                     Dim tmpStart As Integer = InStr(ln, ">", CompareMethod.Binary) + 1
-                    Dim tmp1 As Integer = InStr(ln, "</", CompareMethod.Binary)
-                    Str1 = Replace(Mid(ln, tmpStart, tmp1 - tmpStart), "&amp;", "&")
+                    Dim tmpEnd As Integer = InStr(ln, "</", CompareMethod.Binary)
+                    Str1 = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "&amp;", "&")
                     Str1 = Replace(Str1, "&apos;", "")
                     Str1 = Replace(Str1, "&#13;&#10;", "")
                     Str1 = Replace(Str1, "&#13;", "")
@@ -177,8 +177,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
             If InStr(ln, "<PARTYGSTIN>", CompareMethod.Binary) > 0 Then
                 Dim tmpStart As Integer = InStr(ln, ">", CompareMethod.Binary) + 1
-                Dim tmp1 As Integer = InStr(ln, "</", CompareMethod.Binary)
-                RavGSTIN = Replace(Mid(ln, tmpStart, tmp1 - tmpStart), "'", "''")
+                Dim tmpEnd As Integer = InStr(ln, "</", CompareMethod.Binary)
+                RavGSTIN = Replace(Mid(ln, tmpStart, tmpEnd - tmpStart), "'", "''")
                 Status2 = 1
             End If
             If InStr(ln, "</LEDGER>", CompareMethod.Binary) > 0 And Status = 1 Then
