@@ -33,10 +33,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         ds.ReadXml(rPath)
 
-        Dim PostFix, AccName As DataTable
+        Dim DrTable, AccName As DataTable
         If ds.Tables.Contains("DSPOPDRAMT") Then
             AccName = ds.Tables("DSPACCNAME")
-            PostFix = ds.Tables("DSPOPDRAMT")
+            DrTable = ds.Tables("DSPOPDRAMT")
             dt = ds.Tables("DSPOPCRAMT")
         Else
             MsgBox("Please give Opening Trial Balance...", MsgBoxStyle.Information)
@@ -72,10 +72,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         For i = 0 To AccName.Rows.Count - 1
             Try
-                Amt = Val(PostFix.Rows(i).Item("DSPOPDRAMTA"))
+                Amt = Val(DrTable.Rows(i).Item("DSPOPDRAMTA"))
                 CrAmt = Val(dt.Rows(i).Item("DSPOPCRAMTA"))
             Catch
-                Amt = Val(PostFix.Rows(i).Item("DSPOPDRAMTA"))
+                Amt = Val(DrTable.Rows(i).Item("DSPOPDRAMTA"))
                 CrAmt = Val(dt.Rows(i).Item("DSPOPCRAMTA"))
             End Try
             If Val(Amt) <> 0 And Val(CrAmt) = 0 Then Deb = 1
@@ -117,10 +117,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         ds.ReadXml(rPath)
 
-        Dim AccName, PostFix As DataTable
+        Dim AccName, DrTable As DataTable
         If ds.Tables.Contains("DSPOPDRAMT") Then
             AccName = ds.Tables("DSPACCNAME")
-            PostFix = ds.Tables("DSPOPDRAMT")
+            DrTable = ds.Tables("DSPOPDRAMT")
             dt = ds.Tables("DSPOPCRAMT")
         Else
             MsgBox("Please give Opening Trial Balance...", MsgBoxStyle.Information)
@@ -159,10 +159,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         For i = 0 To AccName.Rows.Count - 1
             Try
-                Amt = Val(PostFix.Rows(i).Item("DSPOPDRAMTA"))
+                Amt = Val(DrTable.Rows(i).Item("DSPOPDRAMTA"))
                 CrAmt = Val(dt.Rows(i).Item("DSPOPCRAMTA"))
             Catch
-                Amt = Val(PostFix.Rows(i).Item("DSPOPDRAMTA"))
+                Amt = Val(DrTable.Rows(i).Item("DSPOPDRAMTA"))
                 CrAmt = Val(dt.Rows(i).Item("DSPOPCRAMTA"))
             End Try
 
