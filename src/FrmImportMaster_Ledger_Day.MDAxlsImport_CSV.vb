@@ -4,8 +4,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Public Sub MDAxlsImport_CSV(ByVal FN As String)
         Dim Recno As Double
         Dim kk As Integer
-        Dim File_Name As System.IO.StreamReader
-        Dim File_Name_ As System.IO.StreamReader
+        Dim GrpReader As System.IO.StreamReader
+        Dim AccReader As System.IO.StreamReader
         Dim FileData As String
         Dim MaxId As Double
         Dim POS As Double
@@ -47,10 +47,10 @@ Partial Public Class FrmImportMaster_Ledger_Day
         MaxId = 0
         rsTemp1.OpenTable("Select isnull(Max(M_ID),0) + 1  as [Mid] from Maacct_" & GlCode & "  Where Code='" & GlCode & "'", CnnSQL)
         If rsTemp1.Rows.Count > 0 Then MaxId = rsTemp1.Rows(0).Item("Mid")
-        File_Name = My.Computer.FileSystem.OpenTextFileReader(FN)
-        Do While Not File_Name.EndOfStream
+        GrpReader = My.Computer.FileSystem.OpenTextFileReader(FN)
+        Do While Not GrpReader.EndOfStream
 ReadNextLine:
-            OleLnRd = File_Name.ReadLine
+            OleLnRd = GrpReader.ReadLine
             OleLnRdData = Split(Replace(OleLnRd, "'", ""), "|")
 
             Recno = Recno + 1
@@ -70,10 +70,10 @@ ReadNextLine:
         kk = 0
         Recno = 0
         FileData = ""
-        File_Name_ = My.Computer.FileSystem.OpenTextFileReader(FN)
-        Do While Not File_Name_.EndOfStream
+        AccReader = My.Computer.FileSystem.OpenTextFileReader(FN)
+        Do While Not AccReader.EndOfStream
 ReadNextDataLine:
-            OleLnRd = File_Name_.ReadLine
+            OleLnRd = AccReader.ReadLine
             OleLnRdData_ = Split(Replace(OleLnRd, "'", ""), "|")
             Recno = Recno + 1
             If Recno = 1 Or OleLnRdData_(0) = "Account Name" Then GoTo ReadNextDataLine
