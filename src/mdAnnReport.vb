@@ -123,35 +123,34 @@ Partial Module mdAnnReport
                 MONName = ""
         End Select
     End Function
-    Public Function JALRIVIADateNew(ByVal ASDF As String) As Date
+    Public Function JALRIVIADateNew(ByVal rDate As String) As Date
         Dim A1, A2, A3 As String
         ' Empty input returns the default Date value.
-        If ASDF = "" Then Exit Function
-        ASDF = Replace(ASDF, ".", "-")
-        ASDF = Replace(ASDF, "/", "-")
+        If rDate = "" Then Exit Function
+        rDate = Replace(rDate, ".", "-")
+        rDate = Replace(rDate, "/", "-")
         ' Expects dd?mm?yyyy with ".", "/" or "-" as separators. "05/03/2021" becomes
         ' "05-Mar-2021" because the first three characters keep the dash. A month outside 01-12
         ' gives an empty month name.
-        A1 = Mid(ASDF, 1, 3) & MONName(Mid(ASDF, 4, 2)) & "-" & Mid(ASDF, 7, 4)
-        JALRIVIADateNew = A1
+        JALRIVIADateNew = Mid(rDate, 1, 3) & MONName(Mid(rDate, 4, 2)) & "-" & Mid(rDate, 7, 4)
     End Function
 
     ''' <summary>
     ''' Empty input returns the default Date value. Otherwise the value is read as a date and passed
     ''' back through dd-MMM-yyyy text.
     ''' </summary>
-    Public Function JALRIVIADate(ByVal ASDF As String) As Date
+    Public Function JALRIVIADate(ByVal rDate As String) As Date
         Dim A1, A2, A3 As String
-        If ASDF = "" Then Exit Function
+        If rDate = "" Then Exit Function
 
         A1 = Format("01 August, 2005", "Short Date")
         A2 = InStr(1, A1, "8")
         If A2 > 2 Then
             A1 = "MMM-dd-yyyy"
-            JALRIVIADate = Format(CType(ASDF, Date), "dd-MMM-yyyy")
+            JALRIVIADate = Format(CType(rDate, Date), "dd-MMM-yyyy")
         Else
             A1 = "dd-MMM-yyyy"
-            JALRIVIADate = Format(CType(ASDF, Date), A1)
+            JALRIVIADate = Format(CType(rDate, Date), A1)
         End If
     End Function
 
