@@ -111,7 +111,7 @@ Partial Module mdAnnReport
 
     Public Sub FillSubReport_ClientHeader(ByVal SubReportName As String, Optional ByVal Centre_Flg As Boolean = True)
         Dim ClntInfo As String = ""
-        Dim NO_Of_CommaSpace As Integer = 0
+        Dim RtfPos As Integer = 0
         Dim Temp_Arr As String()
         Dim strTemp As String
 
@@ -126,17 +126,17 @@ Partial Module mdAnnReport
                 ' Centring only inserts the RTF "\qc" paragraph control word if "\qc " is absent,
                 ' first before "\plain", otherwise after "\pard"; text with neither is left
                 ' uncentred.
-                NO_Of_CommaSpace = InStr(1, strTemp, "\qc ")
-                If NO_Of_CommaSpace = 0 Then
-                    NO_Of_CommaSpace = InStr(1, strTemp, "\plain")
-                    If NO_Of_CommaSpace <> 0 Then
-                        ClntInfo = Mid(strTemp, 1, NO_Of_CommaSpace - 1) & "\qc" & Mid(strTemp, NO_Of_CommaSpace)
+                RtfPos = InStr(1, strTemp, "\qc ")
+                If RtfPos = 0 Then
+                    RtfPos = InStr(1, strTemp, "\plain")
+                    If RtfPos <> 0 Then
+                        ClntInfo = Mid(strTemp, 1, RtfPos - 1) & "\qc" & Mid(strTemp, RtfPos)
                     Else
-                        NO_Of_CommaSpace = InStr(1, strTemp, "\pard")
-                        If NO_Of_CommaSpace <> 0 Then
+                        RtfPos = InStr(1, strTemp, "\pard")
+                        If RtfPos <> 0 Then
                             ' Mid keeps "\pard" plus the character after it, so "\pard\f0" becomes
                             ' "\pard\qc\f0"; this assumes a control word follows "\pard" directly.
-                            ClntInfo = Mid(strTemp, 1, NO_Of_CommaSpace + 5) & "qc\" & Mid(strTemp, NO_Of_CommaSpace + 6)
+                            ClntInfo = Mid(strTemp, 1, RtfPos + 5) & "qc\" & Mid(strTemp, RtfPos + 6)
                         Else
                             ClntInfo = strTemp
 
