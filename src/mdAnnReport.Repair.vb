@@ -3,13 +3,13 @@ Partial Module mdAnnReport
 
     Public Sub RepairData(ByVal Atype As String)
         Dim Cnt As Double
-        Dim [cStr] As String
+        Dim kStr As String
         Dim Repair As New VallavexTable
         Dim RepairChildTbl As New VallavexTable
         Dim Repair_Child1 As New VallavexTable
         Dim m, n, o, p As Integer
 
-        [cStr] = ""
+        kStr = ""
         ' Rows sharing both key and parent are counted together, so a Child count of 2 or more
         ' means that key is duplicated among the groups of this company and type.
         Repair.OpenTable("SELECT COUNT(A_Key) AS Child, A_Key, A_pKey FROM U_Account WHERE (CODE = '" & SqlText(Trim(GlCode)) & "') AND (A_Type = '" & SqlText(Trim(Atype)) & "') AND (A_Group = 1) GROUP BY A_Key, A_pKey", CnnSQL)
@@ -21,11 +21,11 @@ Partial Module mdAnnReport
                         For n = 0 To RepairChildTbl.Rows.Count - 1
                             ' The new keys are 0-based and the order is 1-based. For parent "3.1"
                             ' the siblings become "3.1.0" and "3.1.1", with A_Order 1 and 2.
-                            [cStr] = Trim(RepairChildTbl.Value(n, "a_pkey") & "") & "." & n
-                            ExecuteSQL("UPDATE U_Account set a_key='" & SqlText(Trim([cStr])) & "',A_Order=" & Val(n + 1) & " where a_id=" & Val(RepairChildTbl.Value(n, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=1")
+                            kStr = Trim(RepairChildTbl.Value(n, "a_pkey") & "") & "." & n
+                            ExecuteSQL("UPDATE U_Account set a_key='" & SqlText(Trim(kStr)) & "',A_Order=" & Val(n + 1) & " where a_id=" & Val(RepairChildTbl.Value(n, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=1")
                             ' The old key is passed because the children still point at it through
                             ' a_pkey; the new key is where they are moved to.
-                            Repair_Child("2", Trim(RepairChildTbl.Value(n, "a_key") & ""), Atype, 0, [cStr])
+                            Repair_Child("2", Trim(RepairChildTbl.Value(n, "a_key") & ""), Atype, 0, kStr)
                         Next
                     End If
                 Else
@@ -43,18 +43,18 @@ Partial Module mdAnnReport
                     Repair_Child1.OpenTable("SELECT a_id,a_key,a_type FROM U_Account WHERE a_pkey='" & SqlText(Trim(Repair.Value(m, "a_key") & "")) & "' and (CODE = '" & SqlText(Trim(GlCode)) & "') AND (A_Type = '" & SqlText(Trim(Atype)) & "') AND (A_Group = 0 and A_Repair=0) order by a_pkey", CnnSQL)
                     If Repair_Child1.Rows.Count > 0 Then
                         For p = 0 To Repair_Child1.Rows.Count - 1
-                            [cStr] = Trim(Repair.Value(m, "a_key") & "") & "." & Val(Cnt)
+                            kStr = Trim(Repair.Value(m, "a_key") & "") & "." & Val(Cnt)
                             ' Only keys held by groups are checked, so a ledger skips any slot a
                             ' group already uses.
-                            Do While CheckKey([cStr], Atype)
+                            Do While CheckKey(kStr, Atype)
                                 Cnt = Cnt + 1
-                                [cStr] = Trim(Repair.Value(m, "a_key") & "") & "." & Val(Cnt)
+                                kStr = Trim(Repair.Value(m, "a_key") & "") & "." & Val(Cnt)
                             Loop
                             ' A_Repair=1 keeps this row out of later passes, which all filter on
                             ' A_Repair=0.
-                            ExecuteSQL("UPDATE U_Account set A_Repair=1,A_key='" & SqlText(Trim([cStr])) & "',A_Order=" & Val(Cnt + 1) & " where A_id=" & Val(Repair_Child1.Value(p, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=0")
+                            ExecuteSQL("UPDATE U_Account set A_Repair=1,A_key='" & SqlText(Trim(kStr)) & "',A_Order=" & Val(Cnt + 1) & " where A_id=" & Val(Repair_Child1.Value(p, "a_id") & "") & " and code='" & SqlText(Trim(GlCode)) & "' and a_type='" & SqlText(Trim(Atype)) & "' and a_group=0")
                             ' Merged ledgers under the old key follow this ledger to its new key.
-                            Repair_MergedChild(Trim(Repair_Child1.Value(p, "a_key") & ""), Atype, [cStr])
+                            Repair_MergedChild(Trim(Repair_Child1.Value(p, "a_key") & ""), Atype, kStr)
                             Cnt = Cnt + 1
                         Next
                     End If
