@@ -213,22 +213,22 @@ Partial Module mdAnnReport
     Public Function GetProfitLoss() As Double
         Dim ExDef As Double = 0, Ajust As Double = 0
         Dim Exp As Double, Inc As Double
-        Dim Deb, Bal, Rep As String
+        Dim MergeCond, DebFld, BalFld As String
         Dim SQL As VallavexTable
         Exp = 0 : Inc = 0
 
-        Rep = "A_Bal"
+        BalFld = "A_Bal"
         ' Merged ledgers are left out, and NULL counts as not merged.
-        Deb = " AND (A_Merge=0 or A_Merge is NULL) "
-        Bal = "A_Deb"
+        MergeCond = " AND (A_Merge=0 or A_Merge is NULL) "
+        DebFld = "A_Deb"
 
         ' The LIKE on key + '.%' matches only descendants of the root row with A_Id 1, not that
         ' row itself.
-        Exp = SUM("SELECT sum(" & Rep & ") FROM u_Account WHERE A_Type='Expenditure' AND code='" & SqlText(Trim(GlCode)) & "'" & Deb & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Expenditure' AND A_Id=1 AND code='" & SqlText(Trim(GlCode)) & "')")
-        Inc = SUM("SELECT sum(" & Rep & ") FROM u_Account WHERE A_Type='Income' AND code='" & SqlText(Trim(GlCode)) & "'" & Deb & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Income' AND A_Id=1 AND code='" & SqlText(Trim(GlCode)) & "')")
+        Exp = SUM("SELECT sum(" & BalFld & ") FROM u_Account WHERE A_Type='Expenditure' AND code='" & SqlText(Trim(GlCode)) & "'" & MergeCond & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Expenditure' AND A_Id=1 AND code='" & SqlText(Trim(GlCode)) & "')")
+        Inc = SUM("SELECT sum(" & BalFld & ") FROM u_Account WHERE A_Type='Income' AND code='" & SqlText(Trim(GlCode)) & "'" & MergeCond & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Income' AND A_Id=1 AND code='" & SqlText(Trim(GlCode)) & "')")
 
-        ExDef = SUM("SELECT sum(" & Rep & ") FROM u_Account WHERE A_Type='Expenditure' AND code='" & SqlText(Trim(GlCode)) & "'" & Deb & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Expenditure' AND A_Id=5 AND code='" & SqlText(Trim(GlCode)) & "')")
-        Ajust = SUM("SELECT sum(" & Rep & ") FROM u_Account WHERE A_Type='Income' AND code='" & SqlText(Trim(GlCode)) & "'" & Deb & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Income' AND A_Id=4 AND code='" & SqlText(Trim(GlCode)) & "')")
+        ExDef = SUM("SELECT sum(" & BalFld & ") FROM u_Account WHERE A_Type='Expenditure' AND code='" & SqlText(Trim(GlCode)) & "'" & MergeCond & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Expenditure' AND A_Id=5 AND code='" & SqlText(Trim(GlCode)) & "')")
+        Ajust = SUM("SELECT sum(" & BalFld & ") FROM u_Account WHERE A_Type='Income' AND code='" & SqlText(Trim(GlCode)) & "'" & MergeCond & " AND T_Type='ACCOUNT' AND A_key LIKE (SELECT A_Key + '.%' FROM u_Account WHERE A_Type='Income' AND A_Id=4 AND code='" & SqlText(Trim(GlCode)) & "')")
 
         SQL = New VallavexTable
 
