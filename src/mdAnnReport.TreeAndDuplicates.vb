@@ -146,12 +146,12 @@ Partial Module mdAnnReport
         Dim M1 As New VallavexTable
         SqlCom = New OdbcCommand
         s = ""
-        For [iN] = 0 To 3
+        For i = 0 To 3
             s = ""
-            If [iN] = 0 Then s = "Assets"
-            If [iN] = 1 Then s = "Liabilities"
-            If [iN] = 2 Then s = "Income"
-            If [iN] = 3 Then s = "Expenditure"
+            If i = 0 Then s = "Assets"
+            If i = 1 Then s = "Liabilities"
+            If i = 2 Then s = "Income"
+            If i = 3 Then s = "Expenditure"
 
             MR.OpenTable("SELECT A_Name,A_Group,A_Pkey,COUNT(*) AS Sno FROM U_Account WHERE CODE ='" & GlCode & "' AND A_Type ='" & s & "' GROUP BY A_Name,A_Group,A_Pkey ORDER BY A_Name", CnnSQL)
             For JJ = 0 To MR.Rows.Count - 1
