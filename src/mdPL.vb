@@ -124,7 +124,7 @@ Module mdPL
             FSave.Fields("S_ID") = "" & Val(SID) & ""
         End If
         tmpTable = Nothing
-        FSave.Fields("AID2") = CStr(Val(GetAC_ID(Val(PrntID), tmpAtype, GName)))
+        FSave.Fields("AID2") = Val(GetAC_ID(Val(PrntID), tmpAtype, GName))
         FSave.Fields("S_Type") = "'" & Stype & "'"
         FSave.Fields("Code") = "'" & Trim(Newcode) & "'"
         FSave.Fields("S_Name") = "'" & SqlText(GName) & "'"
