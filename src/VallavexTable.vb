@@ -74,7 +74,7 @@ tryagain:
         If sourceTable.Rows.Count > 0 Then
             For i = 0 To sourceTable.Rows.Count - 1
                 sKey = cKey & "." & i
-                Check_Key = CType(sourceTable.Rows(i)("A_Key"), String)
+                Check_Key = sourceTable.Rows(i)("A_Key")
                 ' The "$" prefix keeps a renamed subtree from matching a sibling's old key that
                 ' has not been renamed yet. Without it, a later pass could pick up rows that were
                 ' already moved.
@@ -187,8 +187,8 @@ tryagain:
             If i = Val(Rows.Count) Then Exit For
             If Rows(i).Item("A_key") = CurrentKey And Rows(i).Item("A_Type") = Trim(AType) Then
                 Check_Key = Rows(i).Item("A_key")
-            ElseIf Mid(CType(Rows(i).Item("A_key"), String), 1, Len(CurrentKey & ".")) = CurrentKey & "." And Rows(i).Item("A_Type") = Trim(AType) Then
-                Check_Key = CType(Mid(CType(Rows(i).Item("A_key"), String), 1, Len(CurrentKey)), String)
+            ElseIf Mid(Rows(i).Item("A_key"), 1, Len(CurrentKey & ".")) = CurrentKey & "." And Rows(i).Item("A_Type") = Trim(AType) Then
+                Check_Key = Mid(Rows(i).Item("A_key"), 1, Len(CurrentKey))
             End If
             If Rows(i).Item("A_Type") = Trim(AType) And CurrentKey = Check_Key Then
                 If Rows(i).Item("A_key") = CurrentKey Then get_Order = CDbl(Rows(i).Item("A_order"))
@@ -208,7 +208,7 @@ tryagain:
             If i = Val(Rows.Count) Then Exit For
             ' Each later sibling takes the key of the one before it. For example, deleting R.1.1
             ' turns R.1.2 into R.1.1 and then R.1.3 into R.1.2.
-            If Val(Rows(i).Item("A_Order")) > get_Order And Rows(i).Item("A_Type") = Trim(AType) And Trim(CType(Rows(i).Item("A_pKey"), String)) = Trim(A_PKey(Sup_Key)) Then
+            If Val(Rows(i).Item("A_Order")) > get_Order And Rows(i).Item("A_Type") = Trim(AType) And Trim(Rows(i).Item("A_pKey")) = Trim(A_PKey(Sup_Key)) Then
                 sKey = CurrentKey
                 CurrentKey = Rows(i).Item("A_key")
                 ReplaceKey(CurrentKey, sKey, AType)
@@ -226,7 +226,7 @@ tryagain:
         If CurrentKey = "R" Then Exit Sub
         Sup_Key = CurrentKey
         For i = 0 To Rows.Count - 1
-            Check_Key = CType(Mid(CType(Rows(i).Item("A_key"), String), 1, Len(CurrentKey)), String)
+            Check_Key = Mid(Rows(i).Item("A_key"), 1, Len(CurrentKey))
             ' Only rows whose A_Name equals Name are removed. Descendants with other names stay.
             If Rows(i).Item("A_Type") = Trim(AType) And CurrentKey = Check_Key And Rows(i).Item("A_Name") = Trim(Name) Then
                 If Rows(i).Item("A_key") = CurrentKey Then get_Order = CDbl(Rows(i).Item("A_order"))
@@ -235,7 +235,7 @@ tryagain:
         Next
         Sort()
         For i = 0 To Rows.Count - 1
-            If Val(Rows(i).Item("A_Order")) > get_Order And Rows(i).Item("A_Type") = Trim(AType) And Trim(CType(Rows(i).Item("A_pKey"), String)) = Trim(A_PKey(Sup_Key)) Then
+            If Val(Rows(i).Item("A_Order")) > get_Order And Rows(i).Item("A_Type") = Trim(AType) And Trim(Rows(i).Item("A_pKey")) = Trim(A_PKey(Sup_Key)) Then
                 sKey = CurrentKey
                 CurrentKey = Rows(i).Item("A_key")
                 ReplaceKey(CurrentKey, sKey, AType)
@@ -251,12 +251,12 @@ tryagain:
     Private Sub ReplaceKey(ByVal CurrentKey As String, ByVal newKey As String, ByVal AType As String)
         Dim i As Integer
         For i = 0 To Rows.Count - 1
-            If (Trim(CurrentKey & ".") = Mid(Trim(CType(Rows(i).Item("a_key"), String)), 1, Len(CurrentKey & ".")) Or Trim(CurrentKey) = Trim(CType(Rows(i).Item("A_key"), String))) And Rows(i).Item("A_type") = AType Then
+            If (Trim(CurrentKey & ".") = Mid(Trim(Rows(i).Item("a_key")), 1, Len(CurrentKey & ".")) Or Trim(CurrentKey) = Trim(Rows(i).Item("A_key"))) And Rows(i).Item("A_type") = AType Then
                 With Rows(i)
                     .BeginEdit()
-                    .Item("A_Key") = Replace(CType(.Item("A_Key"), String), CurrentKey, newKey)
+                    .Item("A_Key") = Replace(.Item("A_Key"), CurrentKey, newKey)
                     .Item("A_pKey") = A_PKey(Trim(CStr(.Item("A_Key"))))
-                    If newKey = Trim(CType(.Item("A_Key"), String)) Then
+                    If newKey = Trim(.Item("A_Key")) Then
                         .Item("A_Order") = Val(.Item("A_Order")) - 1
                     End If
                     .EndEdit()
@@ -308,7 +308,7 @@ tryagain:
                 End If
                 ' Pass 2 moves the current subtree onto the neighbour's key. For example, with
                 ' "R.1.0" and "R.1.1", row "R.1.0.2" becomes "R.1.1.2".
-                NewKey = Key_Next & Mid(CType(Rows(i).Item("A_Key"), String), Len(Key_Prev) + 1)
+                NewKey = Key_Next & Mid(Rows(i).Item("A_Key"), Len(Key_Prev) + 1)
                 Rows(i).Item("A_Key") = NewKey
                 Rows(i).Item("A_pKey") = A_PKey(NewKey)
                 Rows(i).EndEdit()
@@ -365,7 +365,7 @@ tryagain:
             ' The first matching row is taken as the copied head, so the source head must come
             ' before its descendants in row order. The loop bound is fixed at the start, so rows
             ' added here are not scanned again.
-            If (Trim(CType((Rows(i).Item("A_Key") & ""), String)) = sourceKey Or Mid(Trim(CType((Rows(i).Item("A_Key") & ""), String)), 1, Len(sourceKey & ".")) = sourceKey & ".") And Trim(CType(Rows(i).Item("A_Type"), String)) = sourceType Then
+            If (Trim(Rows(i).Item("A_Key") & "") = sourceKey Or Mid(Trim(Rows(i).Item("A_Key") & ""), 1, Len(sourceKey & ".")) = sourceKey & ".") And Trim(Rows(i).Item("A_Type")) = sourceType Then
                 If Fl_copy = True Then
                     Fl_copy = False
                     PKey = TargetNode.Name
@@ -376,8 +376,8 @@ tryagain:
                     Key_last = NewKey
                     Order = TargetNode.Nodes.Count + 1
                 Else
-                    PKey = Replace(CType(Rows(i).Item("A_pKey"), String), sourceKey, Key_last)
-                    NewKey = Replace(CType(Rows(i).Item("A_Key"), String), sourceKey, Key_last)
+                    PKey = Replace(Rows(i).Item("A_pKey"), sourceKey, Key_last)
+                    NewKey = Replace(Rows(i).Item("A_Key"), sourceKey, Key_last)
                     Order = Val(Value(i, "A_Order"))
                 End If
                 ' Once any copied row has A_Merge set, every later row in this paste is flagged
@@ -408,18 +408,18 @@ tryagain:
         ' marked debit, and the reverse holds for Liabilities and Income. For example, a credit
         ' A_Bal of 500 becomes -500 with A_Deb True.
         If (aType = "Assets" Or aType = "Expenditure") And Me.Rows(row).Item("A_Deb") = False Then
-            newAccRow.Item("A_Bal") = ValR(CType(Me.Rows(row).Item("A_Bal") & "", String)) * -1
-            newAccRow.Item("A_pBal") = ValR(CType(Me.Rows(row).Item("A_pBal") & "", String)) * -1
+            newAccRow.Item("A_Bal") = ValR(Me.Rows(row).Item("A_Bal") & "") * -1
+            newAccRow.Item("A_pBal") = ValR(Me.Rows(row).Item("A_pBal") & "") * -1
             newAccRow.Item("A_Deb") = True
             newAccRow.Item("A_pDeb") = True
         ElseIf (aType = "Liabilities" Or aType = "Income") And Me.Rows(row).Item("A_Deb") = True Then
-            newAccRow.Item("A_Bal") = ValR(CType(Me.Rows(row).Item("A_Bal") & "", String)) * -1
-            newAccRow.Item("A_pBal") = ValR(CType(Me.Rows(row).Item("A_pBal") & "", String)) * -1
+            newAccRow.Item("A_Bal") = ValR(Me.Rows(row).Item("A_Bal") & "") * -1
+            newAccRow.Item("A_pBal") = ValR(Me.Rows(row).Item("A_pBal") & "") * -1
             newAccRow.Item("A_Deb") = False
             newAccRow.Item("A_pDeb") = False
         Else
-            newAccRow.Item("A_Bal") = ValR(CType(Me.Rows(row).Item("A_Bal") & "", String))
-            newAccRow.Item("A_pBal") = ValR(CType(Me.Rows(row).Item("A_pBal") & "", String))
+            newAccRow.Item("A_Bal") = ValR(Me.Rows(row).Item("A_Bal") & "")
+            newAccRow.Item("A_pBal") = ValR(Me.Rows(row).Item("A_pBal") & "")
             newAccRow.Item("A_Deb") = Me.Rows(row).Item("A_Deb")
             newAccRow.Item("A_pDeb") = Me.Rows(row).Item("A_Deb")
         End If
@@ -444,7 +444,7 @@ tryagain:
         Dim c As Double = 0
         Dim NewRow As DataRow
         For i = 0 To rsLedger.Rows.Count - 1
-            If Trim(CType(rsLedger.Rows(i).Item("T_Type"), String)) = oldType And Val(rsLedger.Rows(i).Item("L_AccId")) = OldId Then
+            If Trim(rsLedger.Rows(i).Item("T_Type")) = oldType And Val(rsLedger.Rows(i).Item("L_AccId")) = OldId Then
                 c += 1
                 NewRow = rsLedger.NewRow
                 NewRow.Item("T_Type") = newType
@@ -497,13 +497,13 @@ tryagain:
             ' zero-based, so the new key ends in the old child count, and A_Order is one-based.
             For i = 0 To Rows.Count - 1
                 If Value(i, "A_Type") = AType And (Mid(Value(i, "A_Key"), 1, Len(rNode.Name & ".")) = rNode.Name & "." Or Value(i, "A_Key") = rNode.Name) Then
-                    ReplaceFrom = rNode.PrevNode.Name & "." & CType(rNode.PrevNode.Nodes.Count, String)
+                    ReplaceFrom = rNode.PrevNode.Name & "." & rNode.PrevNode.Nodes.Count
                     Rows(i).BeginEdit()
                     If Value(i, "A_Key") = rNode.Name Then
                         Rows(i).Item("A_Order") = rNode.PrevNode.Nodes.Count + 1
                         Rows(i).Item("A_Focus") = "FOCUS"
                     End If
-                    NewKey = Replace(CType(Rows(i).Item("A_Key"), String), rNode.Name, ReplaceFrom)
+                    NewKey = Replace(Rows(i).Item("A_Key"), rNode.Name, ReplaceFrom)
                     Rows(i).Item("A_Key") = NewKey
                     Rows(i).Item("A_pKey") = A_PKey(NewKey)
                     Rows(i).EndEdit()
@@ -517,10 +517,10 @@ tryagain:
                     ReplaceFrom = rNode.Parent.Nodes(i).Name
                     ReplaceTo = rNode.Parent.Name & "." & (i - 1)
                     For ii As Integer = 0 To Rows.Count - 1
-                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
+                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(Rows(ii).Item("A_key"), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
                             Rows(ii).BeginEdit()
                             If ReplaceFrom = Rows(ii).Item("A_key") Then Rows(ii).Item("A_Order") = i
-                            NewKey = Replace(CType(Rows(ii).Item("A_key"), String), ReplaceFrom, ReplaceTo)
+                            NewKey = Replace(Rows(ii).Item("A_key"), ReplaceFrom, ReplaceTo)
                             Rows(ii).Item("A_key") = NewKey
                             Rows(ii).Item("A_pKey") = A_PKey(NewKey)
                             Rows(ii).EndEdit()
@@ -536,12 +536,12 @@ tryagain:
                 ' takes R.1.3.
                 For i = rNode.Parent.Parent.Nodes.Count - 1 To rNode.Parent.NextNode.Index Step -1
                     ReplaceFrom = rNode.Parent.Parent.Nodes(i).Name
-                    ReplaceTo = rNode.Parent.Parent.Name & "." & CType(i + 1, String)
+                    ReplaceTo = rNode.Parent.Parent.Name & "." & (i + 1)
                     For ii As Integer = 0 To Rows.Count - 1
-                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(ii).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
+                        If Value(ii, "A_Type") = AType And (ReplaceFrom & "." = Mid(Rows(ii).Item("A_key"), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(ii).Item("A_key")) Then
                             Rows(ii).BeginEdit()
                             If ReplaceFrom = Rows(ii).Item("A_key") Then Rows(ii).Item("A_Order") = i + 2
-                            NewKey = Replace(CType(Rows(ii).Item("A_key"), String), ReplaceFrom, ReplaceTo)
+                            NewKey = Replace(Rows(ii).Item("A_key"), ReplaceFrom, ReplaceTo)
                             Rows(ii).Item("A_key") = NewKey
                             Rows(ii).Item("A_pKey") = A_PKey(NewKey)
                             Rows(ii).EndEdit()
@@ -552,15 +552,15 @@ tryagain:
             ReplaceFrom = rNode.Name
             ' The node lands just after its old parent. The parent's index is zero-based, so
             ' A_Order is index + 2.
-            ReplaceTo = rNode.Parent.Parent.Name & "." & CType(rNode.Parent.Index + 1, String)
+            ReplaceTo = rNode.Parent.Parent.Name & "." & (rNode.Parent.Index + 1)
             For i = 0 To Rows.Count - 1
-                If Value(i, "A_Type") = AType And (ReplaceFrom & "." = Mid(CType(Rows(i).Item("A_key"), String), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(i).Item("A_key")) Then
+                If Value(i, "A_Type") = AType And (ReplaceFrom & "." = Mid(Rows(i).Item("A_key"), 1, Len(ReplaceFrom & ".")) Or ReplaceFrom = Rows(i).Item("A_key")) Then
                     Rows(i).BeginEdit()
                     If ReplaceFrom = Rows(i).Item("A_key") Then
                         Rows(i).Item("A_Order") = rNode.Parent.Index + 2
                         Rows(i).Item("A_Focus") = "FOCUS"
                     End If
-                    NewKey = Replace(CType(Rows(i).Item("A_key"), String), ReplaceFrom, ReplaceTo)
+                    NewKey = Replace(Rows(i).Item("A_key"), ReplaceFrom, ReplaceTo)
                     Rows(i).Item("A_key") = NewKey
                     Rows(i).Item("A_pKey") = A_PKey(NewKey)
                     Rows(i).EndEdit()
