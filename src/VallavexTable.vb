@@ -96,15 +96,15 @@ tryagain:
     End Sub
 
     Public Function Max(ByVal rField As String, ByVal AType As String) As String
-        Dim y As String
+        Dim rMax As String
         Try
-            y = Compute("Max(" & rField & ")", rField & " Is Not NULL AND A_Type='" & AType & "' ").ToString
+            rMax = Compute("Max(" & rField & ")", rField & " Is Not NULL AND A_Type='" & AType & "' ").ToString
         Catch ex As Exception
             ' With no matching rows, Compute gives DBNull and this returns "". Callers use Val, so
             ' both cases count as 0.
-            y = CStr(0)
+            rMax = CStr(0)
         End Try
-        Return y
+        Return rMax
     End Function
 
     Public Function CountField(ByVal FieldName As String, ByVal CompareValue As String, ByVal AType As String) As Double
