@@ -100,8 +100,7 @@ Partial Friend Class VallavexImport
 
         While mSR.Peek > -1
             LineReadFromFile = mSR.ReadLine()
-            Dim Rep As String = Replace(LineReadFromFile, "Rs.", "")
-            mSW.WriteLine(Rep)
+            mSW.WriteLine(Replace(LineReadFromFile, "Rs.", ""))
 
         End While
         mSR.Close()
@@ -133,8 +132,7 @@ Partial Friend Class VallavexImport
         _cn.ConnectionString = _cs
         If _cn.State <> ConnectionState.Open Then _cn.Open()
         _dat = New VallavexTable
-        Dim _qr As String = "SELECT * from " & _fn
-        _dat.OpenTable(_qr, _cn)
+        _dat.OpenTable("SELECT * from " & _fn, _cn)
 
         If (_dat.Rows.Count > 0) Then
             Dim _s As String
