@@ -210,12 +210,12 @@ Module ModMain
         Return rDate
     End Function
 
-    Function SQLDate2(ByVal ASDF As String) As String 'Every Time
-        If ASDF = "" Then Return ""
+    Function SQLDate2(ByVal rDate As String) As String 'Every Time
+        If rDate = "" Then Return ""
         Dim S1, S2, DOM As String, TempVar() As String
         S1 = Format("01 August, 2005", "Short Date")
         S2 = InStr(1, S1, "8")
-        TempVar = Split(ASDF, "-")
+        TempVar = Split(rDate, "-")
         If S2 > 2 Then
             DOM = TempVar(1) & "/" & TempVar(0) & "/" & TempVar(2)
             FTyp = 1

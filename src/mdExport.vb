@@ -50,8 +50,8 @@ Module mdExport
         Return rDate
 
     End Function
-    Public Function JALRIVIADate1(ByVal ASDF As String) As Date
-        If ASDF = "" Then Exit Function
+    Public Function JALRIVIADate1(ByVal rDate As String) As Date
+        If rDate = "" Then Exit Function
         Dim DateFormat As String
         Dim shortDate As String
         Dim strResult As String
@@ -59,10 +59,10 @@ Module mdExport
         strResult = InStr(1, shortDate, "8")
         If CDbl(strResult) > 2 Then
             DateFormat = "MM-dd-yyyy"
-            JALRIVIADate1 = Format(CDate(ASDF), "MM-dd-yyyy")
+            JALRIVIADate1 = Format(CDate(rDate), "MM-dd-yyyy")
         Else
             DateFormat = "dd-MM-yyyy"
-            JALRIVIADate1 = Format(CDate(ASDF), DateFormat)
+            JALRIVIADate1 = Format(CDate(rDate), DateFormat)
         End If
     End Function
     Public Function MDB_Connection2() As Boolean
