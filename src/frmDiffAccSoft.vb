@@ -8,8 +8,8 @@ Imports System.Data.SqlClient
 Public Class FrmDiffAccSoft
 
     Private Sub CmdSmryReport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdTally.Click
-        ' Style 4 shows Yes and No; on No nothing is saved and this window stays open.
-        If MsgBox("You Want To Set It To Default Data Import Method...", 4) = vbYes Then
+        ' On No nothing is saved and this window stays open.
+        If MsgBox("You Want To Set It To Default Data Import Method...", MsgBoxStyle.YesNo) = vbYes Then
             ' The delete runs before the insert so the company keeps one IMPDATA row. Quotes in
             ' GLId are doubled to keep the literal intact.
             ExecuteSQL("Delete from U_Misc Where Code='" & Replace(CStr(GLId), "'", "''") & "' and T_Type='IMPDATA'", CnnSQL)
@@ -24,7 +24,7 @@ Public Class FrmDiffAccSoft
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        If MsgBox("You Want To Set It To Default Data Import Method...", 4) = vbYes Then
+        If MsgBox("You Want To Set It To Default Data Import Method...", MsgBoxStyle.YesNo) = vbYes Then
             ExecuteSQL("Delete from U_Misc Where Code='" & Replace(CStr(GLId), "'", "''") & "' and T_Type='IMPDATA'", CnnSQL)
             ExecuteSQL("Insert Into U_Misc (Code,T_Type,M_Desc) VALUES ('" & Replace(CStr(GLId), "'", "''") & "','IMPDATA','FARV')", CnnSQL)
 
@@ -48,7 +48,7 @@ Public Class FrmDiffAccSoft
 
 
     Private Sub CmdMDAxls_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdMDAxls.Click
-        If MsgBox("You Want To Set It To Default Data Import Method...", 4) = vbYes Then
+        If MsgBox("You Want To Set It To Default Data Import Method...", MsgBoxStyle.YesNo) = vbYes Then
             ExecuteSQL("Delete from U_Misc Where Code='" & Replace(CStr(GLId), "'", "''") & "' and T_Type='IMPDATA'", CnnSQL)
             ExecuteSQL("Insert Into U_Misc (Code,T_Type,M_Desc) VALUES ('" & Replace(CStr(GLId), "'", "''") & "','IMPDATA','MDAXLS')", CnnSQL)
 
@@ -59,7 +59,7 @@ Public Class FrmDiffAccSoft
     End Sub
 
     Private Sub CmdBusy_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CmdBusy.Click
-        If MsgBox("You Want To Set It To Default Data Import Method...", 4) = vbYes Then
+        If MsgBox("You Want To Set It To Default Data Import Method...", MsgBoxStyle.YesNo) = vbYes Then
             ExecuteSQL("Delete from U_Misc Where Code='" & Replace(CStr(GLId), "'", "''") & "' and T_Type='IMPDATA'", CnnSQL)
             ExecuteSQL("Insert Into U_Misc (Code,T_Type,M_Desc) VALUES ('" & Replace(CStr(GLId), "'", "''") & "','IMPDATA','BUSYXLS')", CnnSQL)
 
