@@ -191,7 +191,7 @@ Module mdExport
 
         Dim FieldName As String = ""
         Dim FieldValue As String = ""
-        Dim DataType As String = ""
+        Dim ColName As String = ""
         Dim FieldType As String = ""
         Dim CNP As String = ""
         RT.OpenTable("SELECT * FROM " & TableName & strCond, CnnSQL)
@@ -207,34 +207,34 @@ Module mdExport
                     FieldType = UCase(RT.Columns(K).DataType.Name())
                     If FieldType = "DATETIME" Then
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
-                            DataType = RT.Columns(K).ColumnName
+                            ColName = RT.Columns(K).ColumnName
                             CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), "''", "'" & RT.Rows(J).Item(K) & "'")
                         End If
                     ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Or FieldType = "DECIMAL" Or FieldType = "SINGLE" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), 0, RT.Rows(J).Item(K))
                     ElseIf FieldType = "BOOLEAN" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
                             CNP = IIf(RT.Rows(J).Item(K), "1", "0")
                         Else
                             CNP = "0"
                         End If
                     ElseIf FieldType = "STRING" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
                             CNP = "'" & Replace(RT.Rows(J).Item(K), "'", " ") & "'"
                         Else
                             CNP = "''"
                         End If
                     Else
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         CNP = ""
                     End If
-                    If Trim(DataType) <> "" Then
-                        FieldName = FieldName & IIf(FieldName = "", "", ",") & DataType
+                    If Trim(ColName) <> "" Then
+                        FieldName = FieldName & IIf(FieldName = "", "", ",") & ColName
                         FieldValue = FieldValue & IIf(FieldValue = "", "", ",") & CNP
-                        DataType = "" : CNP = ""
+                        ColName = "" : CNP = ""
                     End If
                 Next K
                 FieldName = "(" & FieldName & ")"
@@ -335,7 +335,7 @@ Module mdExport
 
         Dim FieldName As String = ""
         Dim FieldValue As String = ""
-        Dim DataType As String = ""
+        Dim ColName As String = ""
         Dim FieldType As String = ""
         Dim CNP As String = ""
         RT.OpenTable("SELECT * FROM " & TableName & strCond, cnnExport)
@@ -354,34 +354,34 @@ Module mdExport
                     FieldType = UCase(RT.Columns(K).DataType.Name())
                     If FieldType = "DATETIME" Then
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
-                            DataType = RT.Columns(K).ColumnName
+                            ColName = RT.Columns(K).ColumnName
                             CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), "''", "'" & VallavexDate(Format(RT.Rows(J).Item(K), "dd-MM-yyyy")) & "'")
                         End If
                     ElseIf InStr(FieldType, "INT") > 0 Or FieldType = "DOUBLE" Or FieldType = "DECIMAL" Or FieldType = "SINGLE" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         CNP = IIf(IsDBNull(RT.Rows(J).Item(K)), 0, RT.Rows(J).Item(K))
                     ElseIf FieldType = "BOOLEAN" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
                             CNP = IIf(RT.Rows(J).Item(K), "1", "0")
                         Else
                             CNP = "0"
                         End If
                     ElseIf FieldType = "STRING" Then
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         If Not IsDBNull(RT.Rows(J).Item(K)) Then
                             CNP = "'" & Replace(RT.Rows(J).Item(K), "'", " ") & "'"
                         Else
                             CNP = "''"
                         End If
                     Else
-                        DataType = RT.Columns(K).ColumnName
+                        ColName = RT.Columns(K).ColumnName
                         CNP = ""
                     End If
-                    If Trim(DataType) <> "" Then
-                        FieldName = FieldName & IIf(FieldName = "", "", ",") & QuoteName(DataType)
+                    If Trim(ColName) <> "" Then
+                        FieldName = FieldName & IIf(FieldName = "", "", ",") & QuoteName(ColName)
                         FieldValue = FieldValue & IIf(FieldValue = "", "", ",") & CNP
-                        DataType = "" : CNP = ""
+                        ColName = "" : CNP = ""
                     End If
                 Next K
                 FieldName = "(" & FieldName & ")"
