@@ -39,9 +39,9 @@ Public Class ClsFormat
     Private Function IndianFormat(ByVal SValue As String) As String
         Dim N_Val, C_Val As String
         Dim Loop_k As Integer
-        Dim Width As String
+        Dim LastGroup As String
         IndianFormat = ""
-        Width = ""
+        LastGroup = ""
         C_Val = ""
         N_Val = ""
         ' Only the first period splits the value, and the decimal part keeps its period and is
@@ -54,7 +54,7 @@ Public Class ClsFormat
         If Loop_k > 3 Then
             ' The last three digits always form one group, and only the digits above them are
             ' paired; for example, "1234567.89" gives "12,34,567.89".
-            Width = Mid(SValue, Loop_k - 2)
+            LastGroup = Mid(SValue, Loop_k - 2)
             SValue = Mid(SValue, 1, Loop_k - 3)
             Loop_k = Len(SValue)
             Do While Loop_k > 0
@@ -78,19 +78,19 @@ Public Class ClsFormat
             Loop
         End If
         ' Integer parts of three digits or fewer come back unchanged.
-        If C_Val = "" And Width = "" Then
+        If C_Val = "" And LastGroup = "" Then
             C_Val = SValue
         Else
-            C_Val = C_Val & "," & Width
+            C_Val = C_Val & "," & LastGroup
         End If
         If N_Val <> "" Then IndianFormat = C_Val & N_Val Else IndianFormat = C_Val
     End Function
     Private Function MillionFormat(ByVal SValue As String) As String
         Dim N_Val, C_Val As String
         Dim Loop_k As Integer
-        Dim Width As String
+        Dim LastGroup As String
         MillionFormat = ""
-        Width = ""
+        LastGroup = ""
         C_Val = ""
         N_Val = ""
         If InStr(SValue, ".") Then
@@ -100,7 +100,7 @@ Public Class ClsFormat
         Loop_k = Len(SValue)
         If Loop_k > 3 Then
             ' Groups of three; for example, "1234567" gives "1,234,567".
-            Width = Mid(SValue, Loop_k - 2)
+            LastGroup = Mid(SValue, Loop_k - 2)
             SValue = Mid(SValue, 1, Loop_k - 3)
             Loop_k = Len(SValue)
             Do While Loop_k > 0
@@ -121,10 +121,10 @@ Public Class ClsFormat
                 Loop_k = Len(SValue)
             Loop
         End If
-        If C_Val = "" And Width = "" Then
+        If C_Val = "" And LastGroup = "" Then
             C_Val = SValue
         Else
-            C_Val = C_Val & "," & Width
+            C_Val = C_Val & "," & LastGroup
         End If
         If N_Val <> "" Then MillionFormat = C_Val & N_Val Else MillionFormat = C_Val
     End Function
