@@ -1,5 +1,5 @@
 ' Stand-in for SQL Server (this program only): rewrites the T-SQL that this program sends into
-' PostgreSQL SQL with the meaning SQL Server gives it (the constructs are listed in shared/notes/sqlserver.md).
+' PostgreSQL SQL with the meaning SQL Server gives it.
 ' Statements already valid for PostgreSQL (psqlODBC's own) come out unchanged. compat.sql holds
 ' the objects the rewritten text relies on (citext, sysobjects, getdate, datediff, operators).
 Imports System.Text
