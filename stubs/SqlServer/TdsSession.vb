@@ -53,7 +53,7 @@ Public Class TdsSession
                 Program.Log("TDS: " & ex.Message)
                 o.SetLength(0) : Err(w, 4002, ex.Message) : Done(w, 2, 0)
             End Try
-            Send(If(type = &H12, &H4, &H4), o.ToArray())
+            Send(&H4, o.ToArray())
         Loop
     End Sub
 
