@@ -7,7 +7,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 #Region "Ledger Data Import - Day Book"
 
     Sub BUSYXlsImport_DayBook_CSV()
-        Call SurroundingSub()
+        Call CreateCSVFor_BusyDayBook()
         Dim day_Bal As String, dk As Double, CHQNO As String, LineArr() As String
         Dim Cnt1 As Integer 'For day book
         Dim Strline As String, objReader As StreamReader, Day_Query1 As String, strInsert2 As String

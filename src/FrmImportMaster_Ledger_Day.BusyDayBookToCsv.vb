@@ -7,7 +7,7 @@ Imports CrystalDecisions.CrystalReports.Engine
 Partial Public Class FrmImportMaster_Ledger_Day
     Inherits System.Windows.Forms.Form
 
-    Private Sub SurroundingSub()
+    Private Sub CreateCSVFor_BusyDayBook()
         'delete temporary csv file if exists
         If System.IO.File.Exists(Application.StartupPath + "\DataMigration.csv") = True Then
             System.IO.File.Delete(Application.StartupPath + "\DataMigration.csv")
@@ -52,7 +52,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         wkBk.Close()
         xlApp.Quit()
     End Sub
-    Private Sub SurroundingSub_Ok()
+    Private Sub CreateCSVFor_BusyDayBook_Ok()
         MsgBox("1")
         If System.IO.File.Exists(Application.StartupPath + "\DataMigration.csv") = True Then
             System.IO.File.Delete(Application.StartupPath + "\DataMigration.csv")

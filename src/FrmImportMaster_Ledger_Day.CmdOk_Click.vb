@@ -245,7 +245,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                                         MDAxlsImport_CSV(TxtMaster.Text)
                                     Else
                                         If Opt6.Checked = True Then
-                                            Salral_xlsImport()
+                                            Saral_xlsImport()
                                         End If
                                     End If
                                 End If

@@ -28,7 +28,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim Book As Object = XL.Workbooks.Open(TxtPath1.Text)
         Dim WS As Object = Book.Sheets(1)
         WS.Range("A1", "A" & WS.UsedRange.Rows.Count).NumberFormat = "dd/mm/yyyy;@"
-        Book.SaveAs(Application.StartupPath & "\FarVisionDayBook.csv", 6)
+        Book.SaveAs(Application.StartupPath & "\FarVisionDayBook.csv", Microsoft.Office.Interop.Excel.XlFileFormat.xlCSV)
         Book.Close()
         XL.Quit()
     End Sub

@@ -15,7 +15,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
 #Region "BILLTNGXLS"
 
-    Public Sub Salral_xlsImport()
+    Public Sub Saral_xlsImport()
 
         Dim MSql As String
         Dim mCnt As Double

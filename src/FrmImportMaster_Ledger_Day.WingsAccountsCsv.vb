@@ -15,7 +15,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
     ''' Converts the first sheet of the workbook named in TxtMaster into WingsAcc.csv, with commas
     ''' and line breaks in columns A to J replaced by spaces.
     ''' </summary>
-    Private Sub CreateCVSFor_Wings()
+    Private Sub CreateCSVFor_Wings()
 
         ' Removes a CSV left by an earlier run from the startup folder.
         If File.Exists(Application.StartupPath & "\WingsAcc.csv") Then

@@ -9,7 +9,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
     ''' Converts the selected workbook to WingsDayBook.csv beside the executable, reshaping cells so
     ''' the text split on commas later lines up.
     ''' </summary>
-    Private Sub CreateCVSFor_WingsDayBook()
+    Private Sub CreateCSVFor_WingsDayBook()
 
         ' Removes output from an earlier run so the reader below never picks up a stale file.
         If IO.File.Exists(Application.StartupPath & "\WingsDayBook.csv") = True Then
@@ -48,8 +48,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         SaveFileCSV = Application.StartupPath & "\WingsDayBook.csv"
 
-        ' File format 6 is Excel's CSV format.
-        book.SaveAs(SaveFileCSV, 6)
+        book.SaveAs(SaveFileCSV, Microsoft.Office.Interop.Excel.XlFileFormat.xlCSV)
         book.Close()
         xlxapp.Quit()
 
@@ -59,7 +58,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Public Sub WingsERPImport_DAYBook_CSV()
         Dim lpVnoHead As Boolean = False
 
-        CreateCVSFor_WingsDayBook()
+        CreateCSVFor_WingsDayBook()
 
         Dim string_arr() As String
         Dim x_string_arr() As String

@@ -6,7 +6,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
     Public Sub WingsERP_CSVImport()
         Dim MasterAdded As Boolean
 
-        CreateCVSFor_Wings()
+        CreateCSVFor_Wings()
 
         ExecuteSQL("Delete from Maacct Where Code='" & GlCode & "'", CnnSQL)
         ExecuteSQL("Delete from Maacct_" & GlCode & " Where Code='" & GlCode & "'", CnnSQL)

@@ -187,7 +187,7 @@ Public Class BusyImportTests
         Dim Frm = Screen.Open("01")
         Try
             Member(Frm, "TxtPath1").Text = Path
-            CallPrivate(Frm, "SurroundingSub")
+            CallPrivate(Frm, "CreateCSVFor_BusyDayBook")
         Finally
             Frm.Dispose()
         End Try

@@ -3,7 +3,7 @@ Imports NPOI.SS.UserModel
 
 ''' <summary>
 ''' The Excel stand-in (stubs/Excel) as the program's own code drives it: the Busy day book's
-''' conversion of a "Sheet1" workbook into DataMigration.csv (SurroundingSub).
+''' conversion of a "Sheet1" workbook into DataMigration.csv (CreateCSVFor_BusyDayBook).
 ''' </summary>
 Public Class ExcelStandInTests
     Private Shared ReadOnly Folder As String = IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "ExcelStandIn-" & Guid.NewGuid().ToString("N"))).FullName
@@ -36,7 +36,7 @@ Public Class ExcelStandInTests
         Return Path
     End Function
 
-    ''' <summary>Runs SurroundingSub on the workbook, with the current directory elsewhere (as a file
+    ''' <summary>Runs CreateCSVFor_BusyDayBook on the workbook, with the current directory elsewhere (as a file
     ''' dialog leaves it), and gives the lines of DataMigration.csv beside the program.</summary>
     Private Shared Function Converted(workbook As String) As String()
         Dim Frm = Screen.Open("01")
@@ -44,7 +44,7 @@ Public Class ExcelStandInTests
         Try
             IO.Directory.SetCurrentDirectory(Folder)
             Member(Frm, "TxtPath1").Text = workbook
-            CallPrivate(Frm, "SurroundingSub")
+            CallPrivate(Frm, "CreateCSVFor_BusyDayBook")
             Return IO.File.ReadAllLines(IO.Path.Combine(Application.StartupPath, "DataMigration.csv"))
         Finally
             IO.Directory.SetCurrentDirectory(Here)
@@ -55,7 +55,7 @@ Public Class ExcelStandInTests
     <Fact>
     Public Sub DayBookBecomesCsvWithDdMmYyyyDatesAndNoCommasInVoucherOrAccount()
         ' 45017 is 1 April 2023. The amounts show as "1,000.00": Excel's CSV keeps what a cell
-        ' shows, so they are quoted; SurroundingSub's Replace takes commas out of C:D only.
+        ' shows, so they are quoted; CreateCSVFor_BusyDayBook's Replace takes commas out of C:D only.
         Dim Lines = Converted(DayBook("#,##0.00",
             {"Busy Day Book"},
             {"Date", "Vch Type", "Vch No", "Account", "Debit", "Credit"},

@@ -1,6 +1,6 @@
 ' Stand-in for Microsoft Excel, for this program only. It has the Excel objects and members that
 ' SelviNo's import code calls: late-bound through CreateObject("Excel.Application"), and
-' early-bound in SurroundingSub_Ok. NPOI does the real work: it reads and writes the .xls and
+' early-bound in CreateCSVFor_BusyDayBook_Ok. NPOI does the real work: it reads and writes the .xls and
 ' .xlsx workbooks. This file writes the CSV text the way Excel saves it (xlCSV).
 Option Strict On
 Imports System.Globalization
