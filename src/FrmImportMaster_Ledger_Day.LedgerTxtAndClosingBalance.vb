@@ -24,7 +24,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim varPosi As Object
         Dim SGSTIN As String
         Dim c As Byte
-        Dim ChildName As Byte
+        Dim InLedger As Byte
         Dim fs As System.IO.FileInfo
 
         strPath = rpath
@@ -61,13 +61,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
         SGSTIN = ""
         fsa = New System.IO.FileStream(strPath, System.IO.FileMode.Open)
         sr = New System.IO.StreamReader(fsa)
-        ChildName = 0
+        InLedger = 0
 
         tPNO = ""
         Do While sr.Peek() > -1
             str = sr.ReadLine()
 
-            If InStr(str, "<LEDGER NAME=") > 0 And ChildName = 0 Then
+            If InStr(str, "<LEDGER NAME=") > 0 And InLedger = 0 Then
                 'Record Name
                 NameStart = InStr(str, "=") + 2
                 NameEnd = InStr(str, "RESERVEDNAME") - 2
@@ -86,11 +86,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Nadd = Replace(Nadd, "|", "\")
 
                 'Check condition
-                ChildName = 1
+                InLedger = 1
             End If
 
             'check Parent
-            If InStr(str, "<PARENT") > 0 And ChildName = 1 Then
+            If InStr(str, "<PARENT") > 0 And InLedger = 1 Then
                 If InStr(str, "<PARENT/>") > 0 Then
                     tPNO = ""
                 Else
@@ -117,12 +117,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 c = 1
             End If
 
-            If InStr(str, "</LEDGER>") > 0 And ChildName = 1 Then
+            If InStr(str, "</LEDGER>") > 0 And InLedger = 1 Then
                 c = 1
             End If
 
 
-            If ChildName = 1 And c = 1 Then
+            If InLedger = 1 And c = 1 Then
                 Dim rs, rs1 As VallavexTable
                 rs = New VallavexTable
                 rs1 = New VallavexTable
@@ -201,7 +201,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Nadd = ""
                 tPNO = ""
                 SGSTIN = ""
-                ChildName = 0
+                InLedger = 0
                 c = 0
                 m = m + 1
             End If
