@@ -102,7 +102,7 @@ tryagain:
         Catch ex As Exception
             ' With no matching rows, Compute gives DBNull and this returns "". Callers use Val, so
             ' both cases count as 0.
-            rMax = CStr(0)
+            rMax = "0"
         End Try
         Return rMax
     End Function
