@@ -8,11 +8,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
     Sub BUSYXlsImport_DayBook_CSV()
         Call CreateCSVFor_BusyDayBook()
-        Dim day_Bal As String, dk As Double, CHQNO As String, LineArr() As String
+        Dim date1 As String, dk As Double, PartyGSTIN As String, LineArr() As String
         Dim Cnt1 As Integer 'For day book
         Dim Strline As String, objReader As StreamReader, Day_Query1 As String, strInsert2 As String
-        Dim vdate As Date, uname As String, parti_name As String, day_query As String, Bal_Str As String
-        Dim i As Integer, j As Integer, counter As Integer, Skip_Start As Boolean, debitta, CreditTa As String, PUREPARTY As String
+        Dim vdate As Date, AccName As String, VType As String, day_query As String, EnteredBy As String
+        Dim i As Integer, j As Integer, counter As Integer, Skip_Start As Boolean, RefNo, RefDT As String, PUREPARTY As String
 
         Dim trvchrrs As New VallavexTable
         trvchrrs.OpenTable("SELECT top 1 * FROM TRVCHR_" & ModMain.GlCode & " WHERE rtrim(code) = '" & Trim(ModMain.GlCode) & "'", CnnSQL)
@@ -39,11 +39,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
         rs_m_id = Nothing
 
         Day_Query1 = ""
-        parti_name = ""
-        uname = ""
-        Bal_Str = ""
-        CreditTa = ""
-        debitta = ""
+        VType = ""
+        AccName = ""
+        EnteredBy = ""
+        RefDT = ""
+        RefNo = ""
         Cnt1 = 0
         strInsert2 = ""
         counter = 0
@@ -57,8 +57,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Pb1.Value = 1
         i = 1
 
-        Dim prvdate As String = ""
-        Dim prvPartName As String = ""
+        Dim Narr As String = ""
+        Dim OrgVno As String = ""
 
         objReader = My.Computer.FileSystem.OpenTextFileReader(Application.StartupPath & "\DataMigration.csv")
         Do While objReader.EndOfStream = False
@@ -76,14 +76,14 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
                 If Trim(LineArr(0)) <> "" Then
                     vdate = Mid(LineArr(0), 1, 2) & "-" & ChkMonth(Mid(LineArr(0), 4, 2)) & "-" & Mid(LineArr(0), 7, 4)
-                    day_Bal = Mid(LineArr(0), 1, 2) & "-" & ChkMonth(Mid(LineArr(0), 4, 2)) & "-" & Mid(LineArr(0), 7, 4)
+                    date1 = Mid(LineArr(0), 1, 2) & "-" & ChkMonth(Mid(LineArr(0), 4, 2)) & "-" & Mid(LineArr(0), 7, 4)
                     If GLSt_Date > vdate Or GLEd_Date < vdate Then '"DD-MMM-YYYY"
                         Me.Cursor = System.Windows.Forms.Cursors.Default
                         MsgBox("Please Select Correct Day Book for Corrent Finincial Year...")
                         Exit Sub
                     End If
                 End If
-                uname = LineArr(3)
+                AccName = LineArr(3)
                 If Val(Replace(LineArr(4), ",", "")) > Val(Replace(LineArr(5), ",", "")) Then
                     dk = Val(Replace(LineArr(4), ",", ""))
                 Else
@@ -91,16 +91,16 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 End If
                 If Val(Replace(LineArr(4), ",", "")) = Val(Replace(LineArr(5), ",", "")) Then Day_Query1 = Day_Query1 & LineArr(3) & ","
 
-                If Trim(LineArr(1)) <> "" Then parti_name = LineArr(1)
-                Bal_Str = ""
+                If Trim(LineArr(1)) <> "" Then VType = LineArr(1)
+                EnteredBy = ""
                 If Trim(LineArr(0)) <> "" Then
-                    prvdate = LineArr(2)
-                    prvPartName = LineArr(2)
+                    Narr = LineArr(2)
+                    OrgVno = LineArr(2)
                 End If
 
                 PUREPARTY = LineArr(3)
-                CreditTa = "NULL"
-                debitta = ""
+                RefDT = "NULL"
+                RefNo = ""
                 If V_No_M_Id <> 1 And Trim(LineArr(0)) <> "" Then
                     If Len(Day_Query1) > 0 Then
                         Day_Query1 = Mid(Day_Query1, 1, Len(Day_Query1) - 1)
@@ -119,9 +119,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     V_No_M_Id = V_No_M_Id + 1
                 End If
 
-                CHQNO = ""
+                PartyGSTIN = ""
                 If dk <> 0 Then
-                    day_query = day_query & "(" & m_id_Dayb & ",'" & ModMain.GlCode & "','" & Replace(Replace(uname, "'", ""), "|", "\") & "'," & dk & ",1,'" & day_Bal & "'," & Val(V_No_M_Id) & ",'" & Replace(Day_Query1, "'", "") & "','" & parti_name & "','" & debitta & "'," & CreditTa & ",'" & CHQNO & "','" & Bal_Str & "','" & prvdate & "','" & prvPartName & "'),"
+                    day_query = day_query & "(" & m_id_Dayb & ",'" & ModMain.GlCode & "','" & Replace(Replace(AccName, "'", ""), "|", "\") & "'," & dk & ",1,'" & date1 & "'," & Val(V_No_M_Id) & ",'" & Replace(Day_Query1, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Narr & "','" & OrgVno & "'),"
                     counter = counter + 1
                     If counter >= 1000 Then
                         day_query = Mid(day_query, 1, Len(day_query) - 1)
