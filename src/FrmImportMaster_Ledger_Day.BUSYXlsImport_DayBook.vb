@@ -23,7 +23,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Loop
         rs.Close()
         rs = Nothing
-        Dim c1 As Integer, rstemp As VallavexTable, v As Double, ACCTNAME As String, BVCHR As String, Tally_accname As String, Narr1 As String, GST_NO As String, RefDT As String
+        Dim c1 As Integer, rstemp As VallavexTable, v As Double, ACCTNAME As String, BVCHR As String, VType As String, EnteredBy As String, RefDT As String, RefNo As String
         v = 0
         rstemp = New VallavexTable()
         rstemp.OpenTable("SELECT isnull(max(vno)+1,1) as vno FROM TRVCHR WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
@@ -32,7 +32,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
             v = Val(rstemp.Value(0, "vno") & "")
         End If
         rstemp = Nothing
-        BVCHR = "" : Tally_accname = "" : ACCTNAME = "" : Narr1 = "" : GST_NO = "" : RefDT = ""
+        BVCHR = "" : VType = "" : ACCTNAME = "" : EnteredBy = "" : RefDT = "" : RefNo = ""
         Pb1.Visible = True
         Pb1.Maximum = xlWorkSheet.UsedRange.Rows.Count() + 1
         Pb1.Minimum = 1
@@ -47,8 +47,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 End If
             End If
         Next
-        Dim Narr As String, EntBy As String
-        Dim vno As Object, Ref As Object
+        Dim AccName As String, PartyGSTIN As String
+        Dim Narr As Object, OrgVno As Object
         Dim BVCHR_BAL As Double
         Dim VDate As Object
         For r As Integer = ProgramStartR To xlWorkSheet.UsedRange.Rows.Count() - 1
@@ -75,34 +75,34 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     BVCHR = BVCHR & xlWorkSheet.cells(r, 4).value & ","
                 End If
                 If Not IsNothing(xlWorkSheet.cells(r, 2).value) AndAlso Trim(xlWorkSheet.cells(r, 2).value.ToString) <> "" Then
-                    Tally_accname = xlWorkSheet.cells(r, 2).value
+                    VType = xlWorkSheet.cells(r, 2).value
                 End If
 
-                Narr1 = ""
-                vno = xlWorkSheet.cells(r, 11).value
-                Ref = xlWorkSheet.cells(r, 11).value
-                Narr = xlWorkSheet.cells(r, 4).value
-                GST_NO = "NULL"
-                RefDT = ""
-                vno = BVCHR
+                EnteredBy = ""
+                Narr = xlWorkSheet.cells(r, 11).value
+                OrgVno = xlWorkSheet.cells(r, 11).value
+                AccName = xlWorkSheet.cells(r, 4).value
+                RefDT = "NULL"
+                RefNo = ""
+                Narr = BVCHR
                 If v <> 1 And Not IsNothing(xlWorkSheet.cells(r, 1).value) Then
                     If Len(BVCHR) > 0 Then BVCHR = Mid(BVCHR, 1, Len(BVCHR) - 1)
                     ExecuteSQL("Update Trvchr Set U_Desc2='" & Replace(BVCHR, "'", "''") & "' where code='" & GlCode & "' and Vno=" & v, CnnSQL)
-                    BVCHR = "" : vno = ""
+                    BVCHR = "" : Narr = ""
                     v = v + 1
                 Else
                     If Not IsNothing(xlWorkSheet.cells(r, 1).value) Then
                         If Len(BVCHR) > 0 Then BVCHR = Mid(BVCHR, 1, Len(BVCHR) - 1)
                         ExecuteSQL("Update Trvchr Set U_Desc2='" & Replace(BVCHR, "'", "''") & "' where code='" & GlCode & "' and Vno=" & v, CnnSQL)
-                        BVCHR = "" : vno = ""
+                        BVCHR = "" : Narr = ""
                         v = v + 1
                     End If
                 End If
 
-                EntBy = ""
+                PartyGSTIN = ""
                 If BVCHR_BAL <> 0 Then
-                    vno = ""
-                    ExecuteSQL("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & VMid & ",'" & GlCode & "','" & Replace(Replace(ACCTNAME, "'", ""), "|", "\") & "'," & BVCHR_BAL & ",1,'" & Replace(VDate & "", "'", "''") & "'," & Val(v) & ",'" & Replace(BVCHR, "'", "") & "','" & Replace(Tally_accname, "'", "''") & "','" & RefDT & "'," & GST_NO & ",'" & EntBy & "','" & Narr1 & "','" & vno & "','" & Replace(Ref, "'", "''") & "')")
+                    Narr = ""
+                    ExecuteSQL("INSERT INTO TRVCHR(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & VMid & ",'" & GlCode & "','" & Replace(Replace(ACCTNAME, "'", ""), "|", "\") & "'," & BVCHR_BAL & ",1,'" & Replace(VDate & "", "'", "''") & "'," & Val(v) & ",'" & Replace(BVCHR, "'", "") & "','" & Replace(VType, "'", "''") & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Narr & "','" & Replace(OrgVno, "'", "''") & "')")
                 End If
                 VMid = VMid + 1
             End If
