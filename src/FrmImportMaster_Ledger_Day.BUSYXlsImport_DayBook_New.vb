@@ -17,8 +17,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim R, i, X As Integer
         Dim Sdt
         Dim SNarr As String
-        Dim SPTyp As String
-        Dim DbCrNumer As VallavexTable
+        Dim EnteredBy As String
+        Dim VnoTable As VallavexTable
         Dim TrvchrNumber As VallavexTable
         Dim SNarrT As String
         Dim V_Type As String
@@ -49,13 +49,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Rd1.Close()
         Rd1 = Nothing
 
-        Dim DbCr As Double = 0.0
-        DbCrNumer = New VallavexTable
-        DbCrNumer.OpenTable("SELECT isnull(max(vno),0) as vno FROM TRVCHR WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
-        If DbCrNumer.Rows.Count > 0 Then
-            DbCr = Val(DbCrNumer.Value(0, "vno") & "")
+        Dim VchNo As Double = 0.0
+        VnoTable = New VallavexTable
+        VnoTable.OpenTable("SELECT isnull(max(vno),0) as vno FROM TRVCHR WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
+        If VnoTable.Rows.Count > 0 Then
+            VchNo = Val(VnoTable.Value(0, "vno") & "")
         End If
-        DbCrNumer = Nothing
+        VnoTable = Nothing
 
 
         MSrNo = 0
@@ -65,7 +65,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         SNarr = ""
         V_Type = ""
         AcNm = ""
-        SPTyp = ""
+        EnteredBy = ""
         RefDt = ""
         RefNo = ""
         Pb1.Visible = True
@@ -84,21 +84,21 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 End If
             End If
         Next
-        Dim Mode As String = "", DocType As String = ""
+        Dim Narr As String = "", OrgVno As String = ""
         For i = CN To S.UsedRange.Rows.Count - 1
 
             If Not IsNothing(S.cells(i, 5).value) Then
                 If Not IsNothing(S.cells(i, 1).value) Then
 
 
-                    Dim Mark() As String
-                    ReDim Mark(4)
-                    Mark(0) = Mid(S.cells(i, 1).value, 4, 2)
-                    Mark(1) = "-"
-                    Mark(2) = ChkMonth(Mid(S.cells(i, 1).value, 1, 2))
-                    Mark(3) = "-"
-                    Mark(4) = Mid(S.cells(i, 1).value, 7, 4)
-                    Sdt = String.Concat(Mark)
+                    Dim DateParts() As String
+                    ReDim DateParts(4)
+                    DateParts(0) = Mid(S.cells(i, 1).value, 4, 2)
+                    DateParts(1) = "-"
+                    DateParts(2) = ChkMonth(Mid(S.cells(i, 1).value, 1, 2))
+                    DateParts(3) = "-"
+                    DateParts(4) = Mid(S.cells(i, 1).value, 7, 4)
+                    Sdt = String.Concat(DateParts)
                 End If
 
                 If GLSt_Date > Sdt Or GLEd_Date < Sdt Then
@@ -123,38 +123,38 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 If Not IsNothing(S.cells(i, 2).value) Then
                     If Trim(S.cells(i, 2).value.ToString) <> "" Then V_Type = S.cells(i, 2).value
                 End If
-                SPTyp = ""
+                EnteredBy = ""
 
                 If Not IsNothing(S.cells(i, 1).value) Then
-                    Mode = S.cells(i, 3).value
-                    DocType = S.cells(i, 3).value
+                    Narr = S.cells(i, 3).value
+                    OrgVno = S.cells(i, 3).value
                 End If
                 SNarrT = S.cells(i, 4).value
                 RefDt = "NULL"
                 RefNo = ""
-                If DbCr <> 1 And Not IsNothing(S.cells(i, 1).value) Then
+                If VchNo <> 1 And Not IsNothing(S.cells(i, 1).value) Then
                     If Len(SNarr) > 0 Then
                         SNarr = Mid(SNarr, 1, Len(SNarr) - 1)
                         X = X + 1
-                        SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & DbCr & vbCrLf
+                        SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & VchNo & vbCrLf
                     End If
                     SNarr = ""
-                    DbCr = DbCr + 1
+                    VchNo = VchNo + 1
                 Else
                     If Not IsNothing(S.cells(i, 1).value) Then
                         If Len(SNarr) > 0 Then
                             SNarr = Mid(SNarr, 1, Len(SNarr) - 1)
                             X = X + 1
-                            SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & DbCr & vbCrLf
+                            SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & VchNo & vbCrLf
                         End If
                         SNarr = ""
-                        DbCr = DbCr + 1
+                        VchNo = VchNo + 1
                     End If
                 End If
                 If X >= 1000 Then X = 0
                 PGSTIN = ""
                 If TAmt <> 0 Then
-                    cSql = cSql & "(" & MRec & ",'" & GlCode & "','" & Replace(Replace(AcNm, "'", ""), "|", "\") & "'," & TAmt & ",1,'" & SqlText(Sdt & "") & "'," & Val(DbCr) & ",'" & Replace(SNarr, "'", "") & "','" & SqlText(V_Type) & "','" & SqlText(RefNo) & "'," & RefDt & ",'" & SqlText(PGSTIN) & "','" & SqlText(SPTyp) & "','" & SqlText(Mode) & "','" & SqlText(DocType) & "'),"
+                    cSql = cSql & "(" & MRec & ",'" & GlCode & "','" & Replace(Replace(AcNm, "'", ""), "|", "\") & "'," & TAmt & ",1,'" & SqlText(Sdt & "") & "'," & Val(VchNo) & ",'" & Replace(SNarr, "'", "") & "','" & SqlText(V_Type) & "','" & SqlText(RefNo) & "'," & RefDt & ",'" & SqlText(PGSTIN) & "','" & SqlText(EnteredBy) & "','" & SqlText(Narr) & "','" & SqlText(OrgVno) & "'),"
                     MSrNo = MSrNo + 1
                     If MSrNo >= 1000 Then
                         cSql = Mid(cSql, 1, Len(cSql) - 1)
@@ -177,7 +177,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         If Len(SNarr) > 0 Then
             SNarr = Mid(SNarr, 1, Len(SNarr) - 1)
-            SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & DbCr & vbCrLf
+            SQLs = SQLs & "Update Trvchr Set U_Desc2='" & Replace(SNarr, "'", "") & "' where code='" & GlCode & "' and Vno=" & VchNo & vbCrLf
         End If
         ExecuteSQL(SQLs, CnnSQL)
         ExcelApp.Application.Workbooks.Close()
