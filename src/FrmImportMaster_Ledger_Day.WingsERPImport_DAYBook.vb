@@ -39,11 +39,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         RstTable = Nothing
         Dim Bvendor = ""
-        Dim Crvno = ""
+        Dim VType = ""
         Dim Tparty = ""
-        Dim Cvname = ""
-        Dim TVehicleNo = ""
-        Dim BSManID As String = ""
+        Dim EnteredBy = ""
+        Dim RefDT = ""
+        Dim RefNo As String = ""
         Pb1.Visible = True
         Pb1.Maximum = WS.UsedRange.Rows.Count + 1
         Pb1.Minimum = 1
@@ -66,7 +66,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim BBillno As String = ""
         Dim Tdate As String
         Dim Tcash As String
-        Dim Btype As String
+        Dim PartyGSTIN As String
         Dim Daybookdate
         For k As Integer = VnoRow To WS.UsedRange.Rows.Count - 1
             If Not IsNothing(WS.cells(k, 3).value) Then
@@ -98,11 +98,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     End If
                 End If
 
-                Cvname = ""
-                Crvno = "Journal"
-                TVehicleNo = "NULL"
-                BSManID = ""
-                Btype = ""
+                EnteredBy = ""
+                VType = "Journal"
+                RefDT = "NULL"
+                RefNo = ""
+                PartyGSTIN = ""
                 Tbvno = WS.cells(k, 3).value
                 BBillno = WS.cells(k, 3).value
                 If Val(WS.cells(k, 8).value) > 0 Then
@@ -111,7 +111,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Else
                     Tdr1 = Val(WS.cells(k, 7).value)
                 End If
-                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(Daybookdate, "'", "''") & "'," & Val(Vno) & ",'" & Replace(Bvendor, "'", "") & "','" & Crvno & "','" & BSManID & "'," & TVehicleNo & ",'" & Btype & "','" & Cvname & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
+                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(Daybookdate, "'", "''") & "'," & Val(Vno) & ",'" & Replace(Bvendor, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
                 m_id += 1
             End If
 
