@@ -71,13 +71,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         Dim DrTmp As OdbcDataReader
         Dim FileLine As String
-        Dim dtVType As VallavexTable
+        Dim VnoTable As VallavexTable
         Dim Cnt As Integer
         Dim dt1 As VallavexTable = New VallavexTable
-        Dim LW_OrgVouNo As Double
+        Dim VchNo As Double
         Dim VDtl1 As Double
         Dim strdate As String
-        Dim vchNo As String
+        Dim PartyGSTIN As String
 
         ' Clearing is offered only when this code already has day-book rows.
         dt1.OpenTable("SELECT top 1 * FROM TRVCHR_" & GlCode & " WHERE rtrim(code) = '" & Trim(GlCode) & "'", CnnSQL)
@@ -97,22 +97,22 @@ Partial Public Class FrmImportMaster_Ledger_Day
         DrTmp.Close()
         DrTmp = Nothing
 
-        LW_OrgVouNo = 0
-        dtVType = New VallavexTable
+        VchNo = 0
+        VnoTable = New VallavexTable
         ' Holds max vno + 1; the first voucher read increments it again, so with max vno 40 the
         ' first imported voucher gets 42.
-        dtVType.OpenTable("SELECT isnull(max(vno)+1,1) as vno FROM TRVCHR_" & GlCode & " WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
-        If dtVType.Rows.Count > 0 Then
-            LW_OrgVouNo = Val(dtVType.Value(0, "vno") & "")
+        VnoTable.OpenTable("SELECT isnull(max(vno)+1,1) as vno FROM TRVCHR_" & GlCode & " WHERE rtrim(code) = '" & Trim(GlCode) & "' ", CnnSQL)
+        If VnoTable.Rows.Count > 0 Then
+            VchNo = Val(VnoTable.Value(0, "vno") & "")
         End If
-        dtVType = Nothing
+        VnoTable = Nothing
 
-        Dim lpStrDate As String = ""
+        Dim UDesc2 As String = ""
         Dim vchVType As String = ""
         Dim vaPrtyName1 As String = ""
-        Dim strNarr As String = ""
+        Dim EnteredBy As String = ""
         Dim vchRefDt As String = ""
-        Dim vchEnteredBY As String = ""
+        Dim RefNo As String = ""
 
         string_arr = File.ReadAllLines(Application.StartupPath & "\WingsDayBook.csv")
 
@@ -141,7 +141,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim objreader As StreamReader = My.Computer.FileSystem.OpenTextFileReader(Application.StartupPath & "\WingsDayBook.csv")
 
         Dim lpOlvNo As String = ""
-        Dim vCurrentNarr As String = ""
+        Dim OrgVno As String = ""
 
         Do While objreader.EndOfStream = False
 
@@ -192,34 +192,34 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 ' field, and is replaced only when the new text does not contain the held one.
                 If x_string_arr.Length <> 11 Then
 
-                    If lpStrDate = "" Then
-                        lpStrDate = Trim(x_string_arr(x_string_arr.Length - 3))
+                    If UDesc2 = "" Then
+                        UDesc2 = Trim(x_string_arr(x_string_arr.Length - 3))
                     Else
-                        If InStr(Trim(x_string_arr(x_string_arr.Length - 3)), lpStrDate) = 0 Then
-                            lpStrDate = Trim(x_string_arr(x_string_arr.Length - 3))
+                        If InStr(Trim(x_string_arr(x_string_arr.Length - 3)), UDesc2) = 0 Then
+                            UDesc2 = Trim(x_string_arr(x_string_arr.Length - 3))
                         End If
                     End If
                 Else
-                    If lpStrDate = "" Then
-                        lpStrDate = Trim(x_string_arr(9))
+                    If UDesc2 = "" Then
+                        UDesc2 = Trim(x_string_arr(9))
                     Else
-                        If InStr(Trim(x_string_arr(9)), lpStrDate) = 0 Then
-                            lpStrDate = Trim(x_string_arr(9))
+                        If InStr(Trim(x_string_arr(9)), UDesc2) = 0 Then
+                            UDesc2 = Trim(x_string_arr(9))
                         End If
                     End If
                 End If
                 ' Consecutive lines with the same voucher number share one vno; a number that
                 ' reappears later gets a new vno.
                 If Trim(x_string_arr(2)) <> lpOlvNo Then
-                    LW_OrgVouNo = LW_OrgVouNo + 1
+                    VchNo = VchNo + 1
                 End If
-                strNarr = ""
+                EnteredBy = ""
                 vchVType = "Journal"
                 vchRefDt = "NULL"
-                vchEnteredBY = ""
-                vchNo = ""
+                RefNo = ""
+                PartyGSTIN = ""
                 lpOlvNo = Trim(x_string_arr(2))
-                vCurrentNarr = Trim(x_string_arr(2))
+                OrgVno = Trim(x_string_arr(2))
                 ' A positive column 7 becomes a negative amount; otherwise column 6 is used, and
                 ' both blank give 0.
                 If Val(Trim(x_string_arr(7))) > 0 Then
@@ -235,21 +235,21 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 dtr1("Amount") = VDtl1
                 dtr1("type") = True
                 dtr1("date1") = FileDate
-                dtr1("vno") = Val(LW_OrgVouNo)
-                dtr1("U_Desc2") = Replace(lpStrDate, "'", "")
+                dtr1("vno") = Val(VchNo)
+                dtr1("U_Desc2") = Replace(UDesc2, "'", "")
                 dtr1("V_Type") = vchVType
                 ' RefNo, PartyGSTIN and ENTEREDBY always receive empty strings here, while narr
                 ' and OrgVno both carry the source voucher number.
-                dtr1("RefNo") = vchEnteredBY
+                dtr1("RefNo") = RefNo
                 ' vchRefDt is always "NULL" at this point, so RefDT stays DBNull.
                 If vchRefDt <> "NULL" Then
                     dtr1("RefDT") = vchRefDt
                 End If
 
-                dtr1("PartyGSTIN") = vchNo
-                dtr1("ENTEREDBY") = strNarr
+                dtr1("PartyGSTIN") = PartyGSTIN
+                dtr1("ENTEREDBY") = EnteredBy
                 dtr1("narr") = lpOlvNo
-                dtr1("OrgVno") = vCurrentNarr
+                dtr1("OrgVno") = OrgVno
                 dts.Rows.Add(dtr1)
                 NextId += 1
             End If
