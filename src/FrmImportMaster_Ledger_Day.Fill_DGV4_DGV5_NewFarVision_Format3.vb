@@ -30,12 +30,12 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Dim st As Double = 14
         PB2.Maximum = xlsheetMaster.UsedRange.Rows.Count
         PB2.Visible = True
-        Dim Tredp_id As String
-        Tredp_id = ""
+        Dim ParentName As String
+        ParentName = ""
         Dim rw As Integer = 14
         Dim rwx As Integer
         Dim CP As Integer
-        Dim CRDR As String
+        Dim AccName As String
         CP = 0
         For i As Integer = 1 To xlsheetMaster.UsedRange.Rows.Count - 1
             If Not IsNothing(xlsheetMaster.Cells(i, 1).value) Then
@@ -90,23 +90,23 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     CP = CP + 1
                     CHP(IIf(i1 = 0, i1, i1 - 1)) = Trim(xlsheetMaster.Cells(D, 1).value)
                     If i1 <= 0 Then
-                        Tredp_id = CHP(i1)
+                        ParentName = CHP(i1)
                     ElseIf i1 - 1 = 0 Then
-                        Tredp_id = CHP(i1 - 1)
+                        ParentName = CHP(i1 - 1)
                     ElseIf i1 - 2 = 1 Then
-                        Tredp_id = CHP(i1 - 2)
+                        ParentName = CHP(i1 - 2)
                     ElseIf i1 - 3 = 2 Then
-                        Tredp_id = CHP(i1 - 3)
+                        ParentName = CHP(i1 - 3)
                     ElseIf i1 - 4 = 3 Then
-                        Tredp_id = CHP(i1 - 4)
+                        ParentName = CHP(i1 - 4)
                     ElseIf i1 - 5 = 4 Then
-                        Tredp_id = CHP(i1 - 5)
+                        ParentName = CHP(i1 - 5)
                     ElseIf i1 - 6 = 5 Then
-                        Tredp_id = CHP(i1 - 6)
+                        ParentName = CHP(i1 - 6)
                     ElseIf i1 - 7 = 6 Then
-                        Tredp_id = CHP(i1 - 7)
+                        ParentName = CHP(i1 - 7)
                     Else
-                        Tredp_id = CHP(i1 - 1)
+                        ParentName = CHP(i1 - 1)
                     End If
                 Else
                     xlsheetMaster.Range("A" & D).Select
@@ -117,13 +117,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Do While True
 
                         If (i1 - 1) > 0 Then
-                            Tredp_id = CHP(i1 - dd)
+                            ParentName = CHP(i1 - dd)
                         ElseIf i1 = 0 Then
-                            Tredp_id = CHP(i1 + 1)
+                            ParentName = CHP(i1 + 1)
                         Else
-                            Tredp_id = CHP(i1 - 1)
+                            ParentName = CHP(i1 - 1)
                         End If
-                        If Tredp_id = "" And i1 - dd > 0 Then
+                        If ParentName = "" And i1 - dd > 0 Then
                             dd = dd + 1
                         Else
                             Exit Do
@@ -134,13 +134,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 End If
                 xlsheetMaster.Range("A" & D).Select
                 If xlsheetMaster.Range("A" & D).Font.Bold Then
-                    DGV6.Rows.Add(New String() {i1, Trim(xlsheetMaster.Cells(D, 1).value), Tredp_id, ""})
+                    DGV6.Rows.Add(New String() {i1, Trim(xlsheetMaster.Cells(D, 1).value), ParentName, ""})
                 End If
-                CRDR = xlsheetMaster.Cells(D, 1).value
-                CRDR = CRDR.Replace(Chr(160), "")
+                AccName = xlsheetMaster.Cells(D, 1).value
+                AccName = AccName.Replace(Chr(160), "")
                 Dim CR6(3) As String
-                CR6(0) = Trim(Tredp_id)
-                CR6(1) = Trim(CRDR)
+                CR6(0) = Trim(ParentName)
+                CR6(1) = Trim(AccName)
                 CR6(2) = xlsheetMaster.Cells(D, 2).value
                 CR6(3) = xlsheetMaster.Cells(D, 3).value
                 DGV4.Rows.Add(CR6)
@@ -170,7 +170,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 End If
             End If
         Next
-        Tredp_id = ""
+        ParentName = ""
         For i As Integer = lastrw To xlsheet.UsedRange.Rows.Count
             If Not IsNothing(xlsheet.Cells(i, 1).value) And Trim(xlsheet.Cells(i, 1).value) <> "Grand Total" Then
                 If xlsheet.Cells(i + 1, 1).indentlevel = xlsheet.Cells(i, 1).indentlevel Then
@@ -178,7 +178,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     New_Code1 = Trim(New_Code1.Replace(Chr(160), ""))
 
                     Dim Cr9(3) As String
-                    Cr9(0) = Tredp_id
+                    Cr9(0) = ParentName
                     Cr9(1) = New_Code1
                     Cr9(2) = xlsheet.Cells(i, 2).value
                     Cr9(3) = xlsheet.Cells(i, 3).value
@@ -186,19 +186,19 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
                 Else
                     If xlsheet.Cells(i + 1, 1).indentlevel < xlsheet.Cells(i, 1).indentlevel Then
-                        Tredp_id = ""
+                        ParentName = ""
 
                         Dim GP_NAME As String
                         GP_NAME = xlsheet.Cells(i, 1).value
                         GP_NAME = GP_NAME.Replace(Chr(160), "")
                         Dim Cr9(3) As String
-                        Cr9(0) = Tredp_id
+                        Cr9(0) = ParentName
                         Cr9(1) = GP_NAME
                         Cr9(2) = xlsheet.Cells(i, 2).value
                         Cr9(3) = xlsheet.Cells(i, 3).value
                         DGV5.Rows.Add(Cr9)
                     Else
-                        Tredp_id = xlsheet.Cells(i, 1).value
+                        ParentName = xlsheet.Cells(i, 1).value
                     End If
                 End If
             End If
