@@ -265,8 +265,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Dim Cramt As Double = 0
                     Dim DRAmt As Double = 0
                     Dim TotAmt As Double = 0
-                    Cramt = Val(DGV4.Rows(i).Cells(2).Value & "")
-                    DRAmt = Val(DGV4.Rows(i).Cells(3).Value & "") * (-1)
+                    DRAmt = Val(DGV4.Rows(i).Cells(2).Value & "")
+                    Cramt = Val(DGV4.Rows(i).Cells(3).Value & "") * (-1)
                     TotAmt = Cramt + DRAmt
                     Dim RTD As New VallavexTable
                     RTD.OpenTable("Select * from Maacct_" & GlCode & " Where  upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(1).Value)), "'", "") & "'", CnnSQL)
@@ -282,8 +282,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Dim Cramt As Double = 0
                     Dim DRAmt As Double = 0
                     Dim TotAmt As Double = 0
-                    Cramt = Val(DGV4.Rows(i).Cells(2).Value & "")
-                    DRAmt = Val(DGV4.Rows(i).Cells(3).Value & "") * (-1)
+                    DRAmt = Val(DGV4.Rows(i).Cells(2).Value & "")
+                    Cramt = Val(DGV4.Rows(i).Cells(3).Value & "") * (-1)
                     TotAmt = Cramt + DRAmt
                     RTD.OpenTable("Select * from Maacct_" & GlCode & " Where  upper(rtrim(Name))='" & Replace(UCase(Trim(DGV4.Rows(i).Cells(1).Value)), "'", "") & "'", CnnSQL)
                     If RTD.Rows.Count > 0 Then
