@@ -34,8 +34,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
         PB2.Minimum = 11
         PB2.Visible = True
         Dim Tbl As New VallavexTable, Tbl1 As New VallavexTable
-        Dim Code As Double, M_Id As Double
-        Code = 1
+        Dim Pos As Double, M_Id As Double
+        Pos = 1
         M_Id = 1
 
         PB2.Maximum = objSheet.UsedRange.Rows.Count + 1
@@ -61,8 +61,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name1 = objSheet.cells(J, 1).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 1).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 1).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 1).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             ElseIf IsNothing(objSheet.cells(J, 2).value) = False Then
@@ -72,8 +72,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name2 = objSheet.cells(J, 2).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 2).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 2).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','" & Replace(Name1, "'", "''") & "')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 2).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','" & Replace(Name1, "'", "''") & "')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             ElseIf IsNothing(objSheet.cells(J, 3).value) = False Then
@@ -83,8 +83,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name3 = objSheet.cells(J, 3).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 3).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 3).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','" & Replace(Name2, "'", "''") & "')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 3).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','" & Replace(Name2, "'", "''") & "')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             ElseIf IsNothing(objSheet.cells(J, 4).value) = False Then
@@ -94,8 +94,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name4 = objSheet.cells(J, 4).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 4).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 4).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','" & Replace(Name3, "'", "''") & "')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 4).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','" & Replace(Name3, "'", "''") & "')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             ElseIf IsNothing(objSheet.cells(J, 5).value) = False Then
@@ -105,8 +105,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name5 = objSheet.cells(J, 5).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 5).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 5).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','" & Replace(Name4, "'", "''") & "')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 5).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','" & Replace(Name4, "'", "''") & "')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             ElseIf IsNothing(objSheet.cells(J, 6).value) = False Then
@@ -116,8 +116,8 @@ Partial Public Class FrmImportMaster_Ledger_Day
                     Name6 = objSheet.cells(J, 6).value
                     Tbl.OpenTable("Select * from Maacct2 Where Code='" & GlCode & "' and Name='" & Replace(objSheet.cells(J, 6).value, "'", "''") & "'", CnnSQL)
                     If Tbl.Rows.Count = 0 Then
-                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 6).value, "'", "''") & "'," & "" & Code & "," & "'" & GlCode & "','" & Replace(Name5, "'", "''") & "')", CnnSQL)
-                        Code = Code + 1
+                        ExecuteSQL("Insert Into Maacct2 (Name,POS,Code,Parent) VALUES ( '" & Replace(objSheet.cells(J, 6).value, "'", "''") & "'," & "" & Pos & "," & "'" & GlCode & "','" & Replace(Name5, "'", "''") & "')", CnnSQL)
+                        Pos = Pos + 1
                     End If
                 End If
             End If
@@ -143,7 +143,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                             Amt = Val(Replace(Bal(0), ",", "")) * -1
                         End If
                     End If
-                    ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,GSTIN,Amount) VALUES ( " & "" & M_Id & "," & "'" & Replace(objSheet.cells(J, Str).value, "'", "''") & "'," & "" & Code - 1 & "," & "'" & GlCode & "'," & "''," & "" & Amt & ")", CnnSQL)
+                    ExecuteSQL("Insert Into Maacct_" & GlCode & " (M_Id,Name,POS,Code,GSTIN,Amount) VALUES ( " & "" & M_Id & "," & "'" & Replace(objSheet.cells(J, Str).value, "'", "''") & "'," & "" & Pos - 1 & "," & "'" & GlCode & "'," & "''," & "" & Amt & ")", CnnSQL)
                     M_Id = M_Id + 1
                 End If
                 TblMaacct.Clear()
