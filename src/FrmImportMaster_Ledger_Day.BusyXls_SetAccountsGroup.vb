@@ -3,11 +3,11 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
     Public Sub BusyXls_SetAccountsGroup()
         Dim Excel As Object = CreateObject("Excel.Application")
-        Dim excelapp As Object = Excel.Workbooks
+        Dim Books As Object = Excel.Workbooks
 
         Dim StartRow As Integer
 
-        excelapp.Open(TxtPath.Text)
+        Books.Open(TxtPath.Text)
         Dim MyWb As Object = Excel.ActiveWorkbook
         Dim misheet As Object = MyWb.ActiveSheet
         misheet = MyWb.Worksheets.Item(1)
