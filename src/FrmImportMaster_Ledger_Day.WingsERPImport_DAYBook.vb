@@ -38,7 +38,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
             Vno = Val(RstTable.Value(0, "vno") & "")
         End If
         RstTable = Nothing
-        Dim Bvendor = ""
+        Dim UDesc2 = ""
         Dim VType = ""
         Dim Tparty = ""
         Dim EnteredBy = ""
@@ -84,13 +84,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
                 Tparty = WS.cells(k, 5).value
                 Tcash = WS.cells(k, 5).value
-                If Bvendor = "" Then
-                    Bvendor = WS.cells(k, 10).value
+                If UDesc2 = "" Then
+                    UDesc2 = WS.cells(k, 10).value
 
                 Else
-                    If InStr(WS.cells(k, 10).value, Bvendor) = 0 Then
+                    If InStr(WS.cells(k, 10).value, UDesc2) = 0 Then
 
-                        Bvendor = WS.cells(k, 10).value
+                        UDesc2 = WS.cells(k, 10).value
 
                         If WS.cells(k, 3).value <> Tbvno Then
                             Vno += 1
@@ -111,7 +111,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Else
                     Tdr1 = Val(WS.cells(k, 7).value)
                 End If
-                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(Daybookdate, "'", "''") & "'," & Val(Vno) & ",'" & Replace(Bvendor, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
+                ExecuteSQL("INSERT INTO TRVCHR_" & GlCode & "(m_id,code,name,amount,type,date1,vno,u_desc2,V_Type,RefNo,RefDT,PartyGSTIN,EnteredBy,Narr,OrgVno) values(" & m_id & ",'" & GlCode & "','" & Replace(Replace(Tparty, "'", ""), "|", "\") & "'," & Tdr1 & ",1,'" & Replace(Daybookdate, "'", "''") & "'," & Val(Vno) & ",'" & Replace(UDesc2, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Replace(Tbvno, "'", "''") & "','" & Replace(BBillno, "'", "''") & "')")
                 m_id += 1
             End If
 
