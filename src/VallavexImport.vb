@@ -86,7 +86,7 @@ Partial Friend Class VallavexImport
     Private Sub CreateNewCSVFile(ByVal ClientPath As String)
         Dim mSrcFS As New IO.FileStream(ClientPath, IO.FileMode.Open, IO.FileAccess.Read)
         Dim _sp As New System.IO.FileInfo(ClientPath)
-        Dim _bak As System.IO.FileInfo = _sp.CopyTo(ClientPath + "_1", True)
+        _sp.CopyTo(ClientPath + "_1", True)
 
         Dim mFI As New IO.FileInfo(ClientPath & "_dup")
         If mFI.Exists Then
@@ -106,7 +106,7 @@ Partial Friend Class VallavexImport
         mSR.Close()
         mSW.Close()
 
-        Dim _fi As System.IO.FileInfo = mFI.CopyTo(ClientPath, True)
+        mFI.CopyTo(ClientPath, True)
         mFI.Delete()
     End Sub
 
@@ -168,7 +168,7 @@ Partial Friend Class VallavexImport
         _cn = Nothing
 
         Dim _bakFile As New IO.FileInfo(rPath & "\" & _fn & "_1")
-        Dim _restored As System.IO.FileInfo = _bakFile.CopyTo(rPath & "\" & _fn, True)
+        _bakFile.CopyTo(rPath & "\" & _fn, True)
         _bakFile.Delete()
         _bakFile = Nothing
 
