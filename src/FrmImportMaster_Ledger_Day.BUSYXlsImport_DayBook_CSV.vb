@@ -10,7 +10,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         Call CreateCSVFor_BusyDayBook()
         Dim date1 As String, dk As Double, PartyGSTIN As String, LineArr() As String
         Dim Cnt1 As Integer 'For day book
-        Dim Strline As String, objReader As StreamReader, Day_Query1 As String, strInsert2 As String
+        Dim Strline As String, objReader As StreamReader, Remarks As String, strInsert2 As String
         Dim vdate As Date, AccName As String, VType As String, day_query As String, EnteredBy As String
         Dim i As Integer, j As Integer, counter As Integer, Skip_Start As Boolean, RefNo, RefDT As String, PUREPARTY As String
 
@@ -38,7 +38,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
         End If
         rs_m_id = Nothing
 
-        Day_Query1 = ""
+        Remarks = ""
         VType = ""
         AccName = ""
         EnteredBy = ""
@@ -89,7 +89,7 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 Else
                     dk = Val(Replace(LineArr(5), ",", "")) * -1
                 End If
-                If Val(Replace(LineArr(4), ",", "")) = Val(Replace(LineArr(5), ",", "")) Then Day_Query1 = Day_Query1 & LineArr(3) & ","
+                If Val(Replace(LineArr(4), ",", "")) = Val(Replace(LineArr(5), ",", "")) Then Remarks = Remarks & LineArr(3) & ","
 
                 If Trim(LineArr(1)) <> "" Then VType = LineArr(1)
                 EnteredBy = ""
@@ -102,26 +102,26 @@ Partial Public Class FrmImportMaster_Ledger_Day
                 RefDT = "NULL"
                 RefNo = ""
                 If V_No_M_Id <> 1 And Trim(LineArr(0)) <> "" Then
-                    If Len(Day_Query1) > 0 Then
-                        Day_Query1 = Mid(Day_Query1, 1, Len(Day_Query1) - 1)
+                    If Len(Remarks) > 0 Then
+                        Remarks = Mid(Remarks, 1, Len(Remarks) - 1)
                         Cnt1 = Cnt1 + 1
-                        strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Day_Query1 & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
+                        strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Remarks & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
                     End If
-                    Day_Query1 = ""
+                    Remarks = ""
                     V_No_M_Id = V_No_M_Id + 1
                 ElseIf Trim(LineArr(0)) <> "" Then
-                    If Len(Day_Query1) > 0 Then
-                        Day_Query1 = Mid(Day_Query1, 1, Len(Day_Query1) - 1)
+                    If Len(Remarks) > 0 Then
+                        Remarks = Mid(Remarks, 1, Len(Remarks) - 1)
                         Cnt1 = Cnt1 + 1
-                        strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Day_Query1 & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
+                        strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Remarks & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
                     End If
-                    Day_Query1 = ""
+                    Remarks = ""
                     V_No_M_Id = V_No_M_Id + 1
                 End If
 
                 PartyGSTIN = ""
                 If dk <> 0 Then
-                    day_query = day_query & "(" & m_id_Dayb & ",'" & ModMain.GlCode & "','" & Replace(Replace(AccName, "'", ""), "|", "\") & "'," & dk & ",1,'" & date1 & "'," & Val(V_No_M_Id) & ",'" & Replace(Day_Query1, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Narr & "','" & OrgVno & "'),"
+                    day_query = day_query & "(" & m_id_Dayb & ",'" & ModMain.GlCode & "','" & Replace(Replace(AccName, "'", ""), "|", "\") & "'," & dk & ",1,'" & date1 & "'," & Val(V_No_M_Id) & ",'" & Replace(Remarks, "'", "") & "','" & VType & "','" & RefNo & "'," & RefDT & ",'" & PartyGSTIN & "','" & EnteredBy & "','" & Narr & "','" & OrgVno & "'),"
                     counter = counter + 1
                     If counter >= 1000 Then
                         day_query = Mid(day_query, 1, Len(day_query) - 1)
@@ -147,9 +147,9 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         End If
 
-        If Len(Day_Query1) > 0 Then
-            Day_Query1 = Mid(Day_Query1, 1, Len(Day_Query1) - 1)
-            strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Day_Query1 & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
+        If Len(Remarks) > 0 Then
+            Remarks = Mid(Remarks, 1, Len(Remarks) - 1)
+            strInsert2 = strInsert2 & "Update Trvchr_" & ModMain.GlCode & "  Set U_Desc2='" & Remarks & "' where code='" & ModMain.GlCode & "' and Vno=" & V_No_M_Id & vbNewLine
         End If
         ExecuteSQL(strInsert2, ModMain.CnnSQL)
 

@@ -29,22 +29,22 @@ Partial Public Class FrmImportMaster_Ledger_Day
 
         Dim i As Integer
 
-        Dim Litotal, ttl As Double
-        ttl = 12
-        Litotal = 1
+        Dim FirstRow, StartRow As Double
+        StartRow = 12
+        FirstRow = 1
         For i = 1 To ObjWorksheetold.UsedRange.Rows.Count - 1
             If IsNothing(ObjWorksheetold.cells(i, 2).value) = False Then
                 If ObjWorksheetold.cells(i, 2).value = "Group Name" Then
-                    Litotal = i + 1
+                    FirstRow = i + 1
                     Exit For
                 End If
             End If
         Next
-        ttl = Litotal
+        StartRow = FirstRow
         PB2.Maximum = ObjWorksheetold.UsedRange.Rows.Count
-        PB2.Minimum = ttl
+        PB2.Minimum = StartRow
         PB2.Visible = True
-        For i = ttl To ObjWorksheetold.UsedRange.Rows.Count
+        For i = StartRow To ObjWorksheetold.UsedRange.Rows.Count
             If IsNothing(ObjWorksheetold.cells(i, 2).value) = False And ObjWorksheetold.cells(i, 2).value <> "Total" Then
 
                 Dim Litmp0 As String
@@ -77,13 +77,13 @@ Partial Public Class FrmImportMaster_Ledger_Day
         For y = 1 To ObjWorksheetnew.UsedRange.Rows.Count - 1
             If IsNothing(ObjWorksheetnew.cells(y, 2).value) = False Then
                 If ObjWorksheetnew.cells(y, 2).value = "Account Head" Then
-                    Litotal = y + 1
+                    FirstRow = y + 1
                     Exit For
                 End If
             End If
         Next
-        ttl = Litotal
-        For y = ttl To ObjWorksheetnew.UsedRange.Rows.Count
+        StartRow = FirstRow
+        For y = StartRow To ObjWorksheetnew.UsedRange.Rows.Count
             If IsNothing(ObjWorksheetnew.cells(y, 2).value) = False And ObjWorksheetnew.cells(y, 2).value <> "Total" Then
 
                 Dim Litmp0 As String
