@@ -124,7 +124,7 @@ Partial Module mdAnnReport
         End Select
     End Function
     Public Function JALRIVIADateNew(ByVal rDate As String) As Date
-        Dim A1, A2, A3 As String
+        Dim A2, A3 As String
         ' Empty input returns the default Date value.
         If rDate = "" Then Exit Function
         rDate = Replace(rDate, ".", "-")
